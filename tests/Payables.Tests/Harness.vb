@@ -1,0 +1,141 @@
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Starts the program as its start does (PayablesPrintForm: Load, then Shown opens the
+''' print-range dialog) and runs a test's steps inside the dialog. Message boxes are answered
+''' and their texts kept, save dialogs get the file name the test gives, report windows are kept
+''' and closed.
+''' </summary>
+Friend Module Harness
+
+    Public Messages As New List(Of String)
+    Public Reports As New List(Of Form)
+    Public SaveAs As String
+    Public Answer As DialogResult = DialogResult.Yes
+
+    Public ReadOnly AppDir As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly SettingsFile As String = Path.Combine(AppDir, "INI", "初期設定.xml")
+    Public ReadOnly DefinitionFile As String = Path.Combine(AppDir, "INI", "H0820NZY_買掛管理表.xml")
+
+    ''' <summary>The route of the screen definition: "1" new, "0" legacy.</summary>
+    Public Sub SetRoute(ByVal strRoute As String)
+        If Not File.Exists(DefinitionFile) Then RunProgram(Sub(frm) Return)
+        Dim enc As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+        Dim s As String = File.ReadAllText(DefinitionFile, enc)
+        s = Text.RegularExpressions.Regex.Replace(s, "<Xml実行環境>\d</Xml実行環境>", "<Xml実行環境>" & strRoute & "</Xml実行環境>")
+        File.WriteAllText(DefinitionFile, s, enc)
+    End Sub
+
+    Public Sub RunProgram(ByVal act As Action(Of PayablesPrintForm))
+        ' FormClosed releases the shared objects; the next start needs them again.
+        gobjCommDB = New clsCommDB.mclsCommDB
+        gobjTenpo = New clsTENPO.mclsTENPO
+        gobjBumon = New clsBUMON.mclsBUMON
+        gobjSiire = New clsSIIRE.mclsSIIRE
+        gobjSystm = New clsSYSTM.mclsSYSTM
+        gobjSname = New clsSNAME.mclsSNAME
+        gFrmMs_Get = New FrmMs_Get
+        gFrm買掛売掛明細 = New Frm買掛売掛明細
+        gFrmプリント範囲 = New Frmプリント範囲
+        gdtbMain = New DataTable
+        Messages.Clear()
+        Reports.Clear()
+
+        Dim frm As New PayablesPrintForm
+        Dim err As Exception = Nothing
+        Dim tmrStep As New Timer With {.Interval = 300}
+        Dim tmrWatch As New Timer With {.Interval = 100}
+        AddHandler tmrStep.Tick,
+            Sub()
+                tmrStep.Stop()
+                Try
+                    act(frm)
+                Catch ex As Exception
+                    err = ex
+                End Try
+                If gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.Visible Then frm.gFrmプリント範囲_Out(1)
+            End Sub
+        AddHandler tmrWatch.Tick, AddressOf AnswerDialogs
+        tmrWatch.Start()
+        tmrStep.Start()
+        Application.Run(frm)
+        tmrWatch.Stop()
+        tmrStep.Stop()
+        If err IsNot Nothing Then Throw New Exception(err.Message, err)
+    End Sub
+
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            Select Case f.GetType().Name
+                Case "MessageBoxForm"
+                    Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                    f.DialogResult = If(f.AcceptButton Is Nothing, DialogResult.OK, Answer)
+                Case "DialogForm"
+                    If SaveAs Is Nothing Then
+                        f.CancelButton.PerformClick()
+                    Else
+                        AllControls(f).Where(Function(c) c.GetType() Is GetType(ComboBox)).Last().Text = SaveAs
+                        f.AcceptButton.PerformClick()
+                    End If
+                Case "mFrmRptPrint"
+                    If f.Visible AndAlso Not Reports.Contains(f) Then
+                        Reports.Add(f)
+                        f.Close()
+                    End If
+            End Select
+        Next
+    End Sub
+
+    Private Function AllControls(ByVal c As Control) As List(Of Control)
+        Dim lst As New List(Of Control)
+        For Each x As Control In c.Controls
+            lst.Add(x)
+            lst.AddRange(AllControls(x))
+        Next
+        Return lst
+    End Function
+
+    ''' <summary>Sets a box of the dialog as a user would and leaves it (the box's tag goes to Lost).</summary>
+    Public Sub Enter(ByVal frm As PayablesPrintForm, ByVal txt As TextBox, ByVal strValue As String)
+        txt.Text = strValue
+        frm.gFrmプリント範囲_Lost(CInt(txt.Tag))
+    End Sub
+
+    ''' <summary>Runs a query on the stand-in database.</summary>
+    Public Function Query(ByVal strSQL As String) As DataTable
+        Dim cnn As New OracleConnection(ReadSetting("Xmlオラクル"))
+        cnn.Open()
+        Dim dtb As New DataTable
+        Dim rdr As OracleDataReader = New OracleCommand(strSQL, cnn).ExecuteReader()
+        For i As Integer = 0 To rdr.FieldCount - 1
+            dtb.Columns.Add(rdr.GetName(i), GetType(Object))
+        Next
+        While rdr.Read()
+            Dim r As DataRow = dtb.NewRow()
+            For i As Integer = 0 To rdr.FieldCount - 1
+                r(i) = rdr.GetValue(i)
+            Next
+            dtb.Rows.Add(r)
+        End While
+        cnn.Close()
+        Return dtb
+    End Function
+
+    Public Function ReadSetting(ByVal strName As String) As String
+        Dim doc As New Xml.XmlDocument
+        doc.Load(SettingsFile)
+        Return doc.GetElementsByTagName(strName)(0).InnerText
+    End Function
+
+    Public Function PdfText(ByVal strPdf As String) As String
+        Dim psi As New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & strPdf & """ -") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
+        Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
+            Dim s As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return s
+        End Using
+    End Function
+End Module
