@@ -12,7 +12,7 @@ bash stubs/dbserver/start-db.sh
 
 mkdir -p run 'run/Z:\SIIRE\SETTING' 'run/Z:\SIIRE\GETDATA'
 cd run
-export MONO_IOMAP=all LANG=ja_JP.UTF-8
+export LANG=ja_JP.UTF-8
 if [ -z "${DISPLAY:-}" ]; then
     Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
     export DISPLAY=:99

@@ -111,10 +111,12 @@ Module Mod新手法
             gdecTaxRate2 = objTAX.RITU
         End If
 
-        ' Only the month digits are compared; when true, the earlier-month passes are skipped and
-        ' the current pass covers the whole range.
+        ' Only the month digits are compared; when true, or without a closing day (the queries then
+        ' do not split the range), the earlier-month passes are skipped and the current pass covers
+        ' the whole range.
         mbln同月 = False
-        If gFrmプリント範囲.txt日付From.Text.Substring(5, 2) = gFrmプリント範囲.txt日付To.Text.Substring(5, 2) Then
+        If gFrmプリント範囲.txt日付From.Text.Substring(5, 2) = gFrmプリント範囲.txt日付To.Text.Substring(5, 2) _
+           Or Val(gFrmプリント範囲.txtレポートFrom.Text) = 0 Then
             mbln同月 = True
         End If
 
@@ -646,6 +648,7 @@ Module Mod新手法
                 '軽減税率対応　１
                 dec対象額 = CDec(r("AFT_Z2_TAISYO"))
                 r("AFT_Z2_ZEIGAK") = fncRound(dec対象額 * gdecTaxRate1 / 100, 0, intTAXCOMP)
+            End If
 
                 '軽減税率対応
                 '仕入先額（計）対象額
@@ -671,7 +674,6 @@ Module Mod新手法
                 dec対象額 = CDec(r("ZGK_Z1_ZEIGAK"))
                 ' The total tax is the sum of the two rounded rate taxes, not a fresh rounding.
                 r("SGK_ZS_ZEIGAK") = dec対象額 + CDec(r("ZGK_Z2_ZEIGAK"))
-            End If
 
             If gFrmプリント範囲.rbn2_1.Checked = True Then
                 ' A carried-over balance is fetched only for suppliers with no purchases in the

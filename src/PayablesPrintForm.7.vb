@@ -161,11 +161,11 @@ Partial Public Class PayablesPrintForm
                         d締日 = DateAdd("m", -1, d締日)
 
                         w基準発行日 = Replace(d締日, "/", "")
-                        w基準発行日 = Mid(w基準発行日, 1, 6) + CStr(CInt(gFrmプリント範囲.txtレポートFrom.Text) + 1)
+                        w基準発行日 = Mid(w基準発行日, 1, 6) + Format(CInt(gFrmプリント範囲.txtレポートFrom.Text) + 1, "00")
 
                         w基準発行日P1 = Replace(Trim(gFrmプリント範囲.txt年月From.Text), "/", "") & "01"
 
-                        w基準年月日 = Replace(Trim(gFrmプリント範囲.txt年月From.Text), "/", "") & String.Format("{0:00}", gFrmプリント範囲.txtレポートFrom.Text)
+                        w基準年月日 = Replace(Trim(gFrmプリント範囲.txt年月From.Text), "/", "") & String.Format("{0:00}", CInt(gFrmプリント範囲.txtレポートFrom.Text))
 
                     ElseIf CInt(gFrmプリント範囲.txtレポートFrom.Text) > C_レポートT Then
                         'レジレシート（チェックがある場合）

@@ -188,8 +188,8 @@ Partial Public Class PayablesPrintForm
         Dim strSQL As String
         Dim blnRtn As Boolean
 
-        ' Work tables and settings are handled only when gJikkouK is not "1". The connection close
-        ' and the release of shared objects below run in every case.
+        ' Work tables are handled only when gJikkouK is not "1". The settings save, the connection
+        ' close and the release of shared objects below run in every case.
         If Trim(gJikkouK) <> "1" Then
 
             ' Oracle stores unquoted table names in upper case, so the literal must match that
@@ -277,6 +277,7 @@ Partial Public Class PayablesPrintForm
             mdrdMate1.Close()
 
             csvRecords.Remove(csvRecords)
+        End If
             
             ' When gintSyoiTenpo is 3, the store copied at load into gintini店舗_Back is written
             ' back. Any store change made during the session is then not kept.
@@ -294,7 +295,6 @@ Partial Public Class PayablesPrintForm
             gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATHLast = gstrIniCSV_WRITE_PATHLast
 
             gobjCommDB.psb共通終了()                         '共通終了処理
-        End If
 
 
         ' The connection is closed only if this form opened it. A connection that was already open
