@@ -1,0 +1,95 @@
+Imports System.Reflection
+
+''' <summary>Job 8: the legacy route (Xml実行環境 "0") with the legacy system's stand-in.</summary>
+Public Class LegacyRouteTests
+    Implements IDisposable
+
+    Private ReadOnly mprcLegacy As Diagnostics.Process
+
+    Public Sub New()
+        Environment.CurrentDirectory = AppDir
+        Directory.CreateDirectory("Z:\SIIRE\SETTING")
+        Directory.CreateDirectory("Z:\SIIRE\GETDATA")
+        Dim strExe As String = Path.GetFullPath(Path.Combine(AppDir, "..", "..", "..", "..", "..", "stubs", "LegacySystem", "bin", "Debug", "LegacySystem.exe"))
+        mprcLegacy = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", """" & strExe & """ """ & SettingsFile & """") With {
+            .UseShellExecute = False, .WorkingDirectory = AppDir})
+        SetRoute("0")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mprcLegacy.Kill()
+    End Sub
+
+    Private Shared Sub SetPeriod(ByVal frm As PayablesPrintForm)
+        With gFrmプリント範囲
+            Enter(frm, .txt年月From, "2024/03")
+            Enter(frm, .txtレポートFrom, "20")
+        End With
+    End Sub
+
+    <Fact>
+    Public Sub F8_WritesTheCsvFromThePrintTable_ThenDropsTheWorkTables()
+        Dim strCsv As String = Path.Combine(Path.GetTempPath(), "payables-legacy.csv")
+        File.Delete(strCsv)
+        SaveAs = strCsv
+        RunProgram(Sub(frm)
+                       SetPeriod(frm)
+                       frm.gFrmプリント範囲_Out(8)
+                   End Sub)
+        SaveAs = Nothing
+        Dim lines() As String = File.ReadAllLines(strCsv, Text.Encoding.GetEncoding("Shift_JIS"))
+        Assert.Equal("101,山田商店,20,02/21～03/20,1833,146,2000,200,1000,80,2505,250,2833,226,4505,450,7338,676,", lines(2))
+        Assert.StartsWith("102,海野水産,20,", lines(3))
+        Assert.Equal(4, lines.Length)
+        Assert.Equal(0D, CDec(Query("SELECT COUNT(*) AS CNT FROM dba_tables WHERE table_name LIKE 'SIIRE_NZY%'").Rows(0)("CNT")))
+        Assert.False(File.Exists("Z:\SIIRE\GETDATA\SRSEND.CSV"))
+    End Sub
+
+    <Fact>
+    Public Sub F7_WritesThePdf()
+        Dim strPdf As String = Path.Combine(Path.GetTempPath(), "payables-legacy.pdf")
+        File.Delete(strPdf)
+        SaveAs = strPdf
+        RunProgram(Sub(frm)
+                       SetPeriod(frm)
+                       frm.gFrmプリント範囲_Out(7)
+                   End Sub)
+        SaveAs = Nothing
+        Dim strText As String = PdfText(strPdf)
+        Assert.Contains("海野水産", strText)
+        Assert.Contains("7,338", strText)
+        Assert.Contains("2024年03月度", strText)
+    End Sub
+
+    <Fact>
+    Public Sub JYOKENWrite_WritesTheScreensConditions()
+        Dim strLine As String = Nothing
+        RunProgram(Sub(frm)
+                       SetPeriod(frm)
+                       gFrmプリント範囲.rbn1_2.Checked = True
+                       frm.GetType().GetMethod("JYOKENWrite", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                       strLine = File.ReadAllText(gStrJPath & gStrJFile)
+                       File.Delete(gStrJPath & gStrJFile)
+                   End Sub)
+        Assert.Equal("1,1,202403,20,0,0,0,999999,2,1" & vbNewLine, strLine)
+    End Sub
+
+    <Fact>
+    Public Sub MissingShareFolders_GiveTheProgramsMessage()
+        Directory.Delete("Z:\SIIRE\GETDATA", True)
+        RunProgram(Sub(frm)
+                       SetPeriod(frm)
+                       frm.gFrmプリント範囲_Out(5)
+                   End Sub)
+        Directory.CreateDirectory("Z:\SIIRE\GETDATA")
+        Assert.Equal("ネットワークが接続していないか必要フォルダがありません。原因確認後再実行してください。", Messages.Last())
+        Assert.Empty(Reports)
+    End Sub
+
+    <Fact>
+    Public Sub F1_DropsLeftOverWorkTables()
+        Query("CREATE TABLE SIIRE_NZY_WORK1 (SIIRE NUMERIC(6))")
+        RunProgram(Sub(frm) Return)
+        Assert.Equal(0D, CDec(Query("SELECT COUNT(*) AS CNT FROM dba_tables WHERE table_name = 'SIIRE_NZY_WORK1'").Rows(0)("CNT")))
+    End Sub
+End Class
