@@ -6,7 +6,7 @@ Namespace clsCommDB
 
 #Region "変数"
         ''' <summary>初期設定ファイル（mstrPATH からの相対）</summary>
-        Private Const mc初期設定_File As String = "\INI\初期設定.xml"
+        Private ReadOnly mc初期設定_File As String = Path.Combine("INI", "初期設定.xml")
         Private ReadOnly Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
         Private ReadOnly serializer As New System.Xml.Serialization.XmlSerializer(GetType(Xml初期設定))
 
@@ -53,7 +53,7 @@ Namespace clsCommDB
         ''' <returns>読込めなかった時 False</returns>
         Public Function pfc共通開始(ByVal objForm As Object) As Boolean
             Try
-                Using fs As New StreamReader(mstrPATH & mc初期設定_File, Shift_JIS)
+                Using fs As New StreamReader(Path.Combine(mstrPATH, mc初期設定_File), Shift_JIS)
                     Xml初期設定 = CType(serializer.Deserialize(fs), Xml初期設定)
                 End Using
             Catch ex As Exception
@@ -73,7 +73,7 @@ Namespace clsCommDB
         ''' Xml初期設定 を初期設定ファイルへ書込む（読込みと同じ形式・Shift_JIS、上書き）
         ''' </summary>
         Public Sub subXML初期設定_WRITE()
-            Using fs As New StreamWriter(mstrPATH & mc初期設定_File, False, Shift_JIS)
+            Using fs As New StreamWriter(Path.Combine(mstrPATH, mc初期設定_File), False, Shift_JIS)
                 serializer.Serialize(fs, Xml初期設定)
             End Using
         End Sub
@@ -132,7 +132,7 @@ Namespace clsCommDB
         ''' ログファイル（XmlLOG_PATH \ XmlLOG）へ日時付きで１行追記する
         ''' </summary>
         Public Sub psbログ出力(ByVal strLog As String)
-            File.AppendAllText(Xml初期設定.XmlLOG_PATH & "\" & Xml初期設定.XmlLOG,
+            File.AppendAllText(Path.Combine(Xml初期設定.XmlLOG_PATH, Xml初期設定.XmlLOG),
                                Format(Now, "yyyy/MM/dd HH:mm:ss") & " " & strLog & vbCrLf, Shift_JIS)
         End Sub
 #End Region

@@ -10,7 +10,7 @@ if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=:97
     sleep 1
 fi
-export LANG=ja_JP.UTF-8
+export LANG=ja_JP.UTF-8 DOTNET_CLI_UI_LANGUAGE=en
 
 set +e
 dotnet test tests/Payables.Tests 2>&1 | tee /tmp/payables-test.log
