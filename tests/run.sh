@@ -12,10 +12,14 @@ if [ -z "${DISPLAY:-}" ]; then
 fi
 export LANG=ja_JP.UTF-8 DOTNET_CLI_UI_LANGUAGE=en
 
+dotnet build -nologo -v q tests/Payables.Tests
+dotnet build -nologo -v q stubs/LegacySystem/LegacySystem.vbproj
+out=tests/Payables.Tests/bin/Debug/net48
 set +e
-dotnet test tests/Payables.Tests 2>&1 | tee /tmp/payables-test.log
+mono "$out/xunit.console.exe" "$out/Payables.Tests.dll" -parallel none -noshadow 2>&1 | tee /tmp/payables-test.log
 rc=${PIPESTATUS[0]}
 set -e
 # The plain closing line: "N passed, N failed".
-sed -nE 's/.*Failed: +([0-9]+), Passed: +([0-9]+).*/\2 passed, \1 failed/p' /tmp/payables-test.log | tail -1
+sed -nE 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+).*/\1 \3/p' /tmp/payables-test.log | tail -1 |
+    while read -r total failed; do echo "$((total - failed)) passed, $failed failed"; done
 exit $rc
