@@ -170,6 +170,7 @@ Module Mod新手法
                 End If
             Next
 
+            dtbBack.DefaultView.Sort = gdtbPrint.DefaultView.Sort
             gdtbPrint = dtbBack
 
         End If

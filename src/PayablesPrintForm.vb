@@ -162,7 +162,6 @@ Partial Public Class PayablesPrintForm
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
         Me.ClientSize = New System.Drawing.Size(104, 19)
         Me.ControlBox = False
-        Me.Enabled = False
         Me.ForeColor = System.Drawing.Color.White
         Me.KeyPreview = True
         Me.MaximizeBox = False

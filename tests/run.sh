@@ -19,7 +19,10 @@ set +e
 mono "$out/xunit.console.exe" "$out/Payables.Tests.dll" -parallel none -noshadow 2>&1 | tee /tmp/payables-test.log
 rc=${PIPESTATUS[0]}
 set -e
-# The plain closing line: "N passed, N failed".
-sed -nE 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+).*/\1 \3/p' /tmp/payables-test.log | tail -1 |
-    while read -r total failed; do echo "$((total - failed)) passed, $failed failed"; done
+# The plain closing line: "N passed, N failed". A run that ends without the runner's summary
+# (the program's End stops the process) fails.
+summary=$(sed -nE 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+).*/\1 \3/p' /tmp/payables-test.log | tail -1)
+[ -n "$summary" ] || { echo "0 passed, 1 failed: the test run ended without its summary"; exit 1; }
+read -r total failed <<< "$summary"
+echo "$((total - failed)) passed, $failed failed"
 exit $rc

@@ -17,7 +17,8 @@ Friend Module Harness
 
     Public ReadOnly AppDir As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly SettingsFile As String = Path.Combine(AppDir, "INI", "初期設定.xml")
-    Public ReadOnly DefinitionFile As String = Path.Combine(AppDir, "INI", "H0820NZY_買掛管理表.xml")
+    ''' <summary>The program's own path of its screen definition (one file name under Mono on Linux).</summary>
+    Public ReadOnly DefinitionFile As String = Application.StartupPath & "\INI\H0820NZY_買掛管理表.xml"
 
     ''' <summary>The route of the screen definition: "1" new, "0" legacy.</summary>
     Public Sub SetRoute(ByVal strRoute As String)
@@ -60,7 +61,13 @@ Friend Module Harness
         AddHandler tmrWatch.Tick, AddressOf AnswerDialogs
         tmrWatch.Start()
         tmrStep.Start()
-        Application.Run(frm)
+        ' Under Mono the message loop of Application.Run does not end when the main form closes
+        ' inside the dialog's loop, so the test pumps messages until the form is gone.
+        frm.Show()
+        Do Until frm.IsDisposed
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
         tmrWatch.Stop()
         tmrStep.Stop()
         If err IsNot Nothing Then Throw New Exception(err.Message, err)

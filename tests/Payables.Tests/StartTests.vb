@@ -33,7 +33,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub F1_SavesOperatorAndLastCsvFolder()
-        Dim strBackup As String = File.ReadAllText(SettingsFile)
+        Dim bytBackup() As Byte = File.ReadAllBytes(SettingsFile)
         Try
             RunProgram(Sub(frm)
                            gFrmプリント範囲.glngIni担当者 = 42
@@ -45,7 +45,7 @@ Public Class StartTests
             RunProgram(Sub(frm) Return)
             Assert.Equal(42L, glngIni担当者)
         Finally
-            File.WriteAllText(SettingsFile, strBackup)
+            File.WriteAllBytes(SettingsFile, bytBackup)
         End Try
     End Sub
 End Class
