@@ -11,6 +11,10 @@ if [ -z "${DISPLAY:-}" ]; then
     sleep 1
 fi
 export LANG=ja_JP.UTF-8 DOTNET_CLI_UI_LANGUAGE=en
+# F6 prints to the default printer: a PDF printer of CUPS (cups-pdf).
+pgrep -x cupsd >/dev/null || cupsd
+lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E
+lpadmin -d PDF
 
 dotnet build -nologo -v q tests/Payables.Tests
 dotnet build -nologo -v q stubs/LegacySystem/LegacySystem.vbproj

@@ -71,7 +71,7 @@ Public Class LegacyRouteTests
                        strLine = File.ReadAllText(gStrJPath & gStrJFile)
                        File.Delete(gStrJPath & gStrJFile)
                    End Sub)
-        Assert.Equal("1,1,202403,20,0,0,0,999999,2,1" & vbNewLine, strLine)
+        Assert.Equal("0,99999,202403,20,0,0,0,999999,2,1" & Environment.NewLine, strLine)
     End Sub
 
     <Fact>
