@@ -76,10 +76,6 @@ Namespace Oracle.DataAccess.Client
         Public Sub Commit()
             mtrn.Commit()
         End Sub
-
-        Public Sub Rollback()
-            mtrn.Rollback()
-        End Sub
     End Class
 
     Public Class OracleParameter
@@ -108,7 +104,6 @@ Namespace Oracle.DataAccess.Client
         Public Property CommandText As String
         Public Property CommandType As CommandType = CommandType.Text
         Public Property Connection As OracleConnection
-        Public Property Transaction As OracleTransaction
         Public ReadOnly Property Parameters As New OracleParameterCollection
 
         Public Sub New()
@@ -142,18 +137,11 @@ Namespace Oracle.DataAccess.Client
             Return New OracleDataReader(dtb.CreateDataReader())
         End Function
 
-        Public Function ExecuteScalar() As Object
-            Using cmd As NpgsqlCommand = ToNpgsql()
-                Return cmd.ExecuteScalar()
-            End Using
-        End Function
-
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
 
         Private Function ToNpgsql() As NpgsqlCommand
             Dim cmd As New NpgsqlCommand(Rewrite(CommandText), Connection.mcnn)
-            If Transaction IsNot Nothing Then cmd.Transaction = Transaction.mtrn
             For Each prm As OracleParameter In Parameters
                 cmd.Parameters.AddWithValue(prm.ParameterName.TrimStart(":"c), If(prm.Value, DBNull.Value))
             Next

@@ -17,7 +17,7 @@ Public Class LegacyRouteTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        mprcLegacy.Kill()
+        If Not mprcLegacy.HasExited Then mprcLegacy.Kill()
     End Sub
 
     Private Shared Sub SetPeriod(ByVal frm As PayablesPrintForm)
@@ -84,6 +84,38 @@ Public Class LegacyRouteTests
         Directory.CreateDirectory("Z:\SIIRE\GETDATA")
         Assert.Equal("ネットワークが接続していないか必要フォルダがありません。原因確認後再実行してください。", Messages.Last())
         Assert.Empty(Reports)
+    End Sub
+
+    <Fact>
+    Public Sub NoMatchingData_GivesTheProgramsMessage()
+        RunProgram(Sub(frm)
+                       With gFrmプリント範囲
+                           Enter(frm, .txt年月From, "2023/01")
+                           Enter(frm, .txtレポートFrom, "20")
+                       End With
+                       frm.gFrmプリント範囲_Out(5)
+                   End Sub)
+        Assert.Equal("条件合致のデータは存在しません。条件を変更して再実行してください。", Messages.Last())
+        Assert.Empty(Reports)
+    End Sub
+
+    <Fact>
+    Public Sub InsertKaikake1_SkipsRowsWithBadNumbers()
+        mprcLegacy.Kill()
+        Dim intRows As Integer
+        RunProgram(Sub(frm)
+                       File.WriteAllLines(gStrKPath & gStrKFile,
+                           {"101,山田商店,20,0,20240305,1,4901000000011,3005,4200",
+                            "101,山田商店,20,0,2024030X,1,4901000000011,100,140",
+                            "102,海野水産,20,99,20240304,1,4901000000028,105,150"}, Text.Encoding.GetEncoding(932))
+                       For Each strStep As String In {"CSVRead", "CreateTempTable", "InsertKaikake1"}
+                           Dim m As MethodInfo = frm.GetType().GetMethod(strStep, BindingFlags.NonPublic Or BindingFlags.Instance)
+                           m.Invoke(frm, If(strStep = "CSVRead", New Object() {gStrKPath & gStrKFile}, Nothing))
+                       Next
+                       intRows = CInt(Query("SELECT COUNT(*) AS CNT FROM SIIRE_NZY_WORK1").Rows(0)("CNT"))
+                       File.Delete(gStrKPath & gStrKFile)
+                   End Sub)
+        Assert.Equal(2, intRows)
     End Sub
 
     <Fact>

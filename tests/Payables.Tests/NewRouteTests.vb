@@ -38,12 +38,20 @@ Public Class NewRouteTests
     <Fact>
     Public Sub F6_PrintsTheReport()
         SetRoute("1")
+        ' The default printer is CUPS's PDF printer, which writes each job into ~/PDF.
+        Dim strDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Directory.CreateDirectory(strDir)
+        Dim intJobs As Integer = Directory.GetFiles(strDir).Length
         RunProgram(Sub(frm)
                        SetPeriod(frm, "2024/03", "20")
                        frm.gFrmプリント範囲_Out(6)
                    End Sub)
-        Assert.Equal(2, gintPrintType)
         Assert.Empty(Messages)
+        Dim dtmEnd As Date = Now.AddSeconds(30)
+        Do While Directory.GetFiles(strDir).Length = intJobs AndAlso Now < dtmEnd
+            Threading.Thread.Sleep(500)
+        Loop
+        Assert.Equal(intJobs + 1, Directory.GetFiles(strDir).Length)
     End Sub
 
     <Fact>
@@ -102,6 +110,18 @@ Public Class NewRouteTests
         Assert.Equal({"日付の指定値が不正です", "指定期間が２ヶ月を超えています", "指定締日の仕入先は在りません",
                       "指定条件の有効なデータは在りませんでした"}, Messages)
         Assert.Empty(Reports)
+    End Sub
+
+    <Fact>
+    Public Sub Execute_SameMonth_PutsEverythingInTheCurrentMonth()
+        SetRoute("1")
+        RunProgram(Sub(frm)
+                       SetPeriod(frm, "2024/03", "99")
+                       frm.gFrmプリント範囲_Out(5)
+                   End Sub)
+        ' 103 (切上げ) in March: 8% 999 → 79.92 → 80, 10% 2002 - 1001 → 100.1 → 101.
+        Assert.Equal({0D, 999D, 80D, 1001D, 101D, 2000D, 181D},
+                     {"BEF_Z1_TAISYO", "AFT_Z1_TAISYO", "AFT_Z1_ZEIGAK", "AFT_Z2_TAISYO", "AFT_Z2_ZEIGAK", "SGK_ZS_TAISYO", "SGK_ZS_ZEIGAK"}.Select(Function(c) CDec(Row(103)(c))).ToArray())
     End Sub
 
     <Fact>
