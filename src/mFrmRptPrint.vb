@@ -71,19 +71,7 @@ Public Class mFrmRptPrint
         Else
             strSQL &= "ORDER BY NM, SIME "
         End If
-        Dim cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-        Dim rdr As OracleDataReader = cmd.ExecuteReader()
-        For i As Integer = 0 To rdr.FieldCount - 1
-            dtb.Columns.Add(rdr.GetName(i), GetType(Object))
-        Next
-        While rdr.Read()
-            Dim objRow(rdr.FieldCount - 1) As Object
-            For i As Integer = 0 To rdr.FieldCount - 1
-                objRow(i) = rdr.GetValue(i)
-            Next
-            dtb.Rows.Add(objRow)
-        End While
-        rdr.Close()
+        gobjTenpo.pfcSQL_DataTable_EXEC(strSQL, dtb)
         Return dtb
     End Function
 

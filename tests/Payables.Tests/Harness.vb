@@ -112,21 +112,11 @@ Friend Module Harness
 
     ''' <summary>Runs a query on the stand-in database.</summary>
     Public Function Query(ByVal strSQL As String) As DataTable
-        Dim cnn As New OracleConnection(ReadSetting("Xmlオラクル"))
-        cnn.Open()
+        Dim obj As New clsTENPO.mclsTENPO With {.mcnnMate = New OracleConnection(ReadSetting("Xmlオラクル"))}
         Dim dtb As New DataTable
-        Dim rdr As OracleDataReader = New OracleCommand(strSQL, cnn).ExecuteReader()
-        For i As Integer = 0 To rdr.FieldCount - 1
-            dtb.Columns.Add(rdr.GetName(i), GetType(Object))
-        Next
-        While rdr.Read()
-            Dim r As DataRow = dtb.NewRow()
-            For i As Integer = 0 To rdr.FieldCount - 1
-                r(i) = rdr.GetValue(i)
-            Next
-            dtb.Rows.Add(r)
-        End While
-        cnn.Close()
+        obj.mcnnMate.Open()
+        obj.pfcSQL_DataTable_EXEC(strSQL, dtb)
+        obj.mcnnMate.Close()
         Return dtb
     End Function
 

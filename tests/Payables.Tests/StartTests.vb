@@ -5,6 +5,7 @@ Public Class StartTests
     Public Sub Start_OpensTheDialogWithItsHeaderAndKeys()
         Dim hdr() As String = Nothing
         Dim blnF5 As Boolean
+        File.Delete(DefinitionFile)
         RunProgram(Sub(frm)
                        hdr = CType(gFrmプリント範囲.CntHP.mcntHP_NAME.Clone(), String())
                        blnF5 = gFrmプリント範囲.CntFP.mcntFPintF_FUNC(5)
