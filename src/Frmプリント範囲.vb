@@ -213,6 +213,14 @@ Public Class Frmプリント範囲
     End Sub
 
     ''' <summary>
+    ''' 閉じた後は配置し直さない。この画面の上にモーダルで出した画面（メッセージ・保存ダイアログ・帳票出力画面）は
+    ''' この画面を Owner に持ったまま残り、Mono ではプロセス終了時のファイナライザがフォント解放後に配置し直す。
+    ''' </summary>
+    Private Sub Frmプリント範囲_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Me.SuspendLayout()
+    End Sub
+
+    ''' <summary>
     ''' 項目 k の名称・From・To（ToTxtFlag=1 のとき）を画面定義の位置に置き、初期値をセットする
     ''' </summary>
     Private Sub subItem_Disp(ByVal k As Integer)

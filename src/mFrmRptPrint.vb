@@ -53,11 +53,11 @@ Public Class mFrmRptPrint
                 Viewer1.Document = rpt.Document
             Case 2      '直接印刷（既定のプリンター）
                 rpt.Document.Print()
-                Me.Close()
+                Me.DialogResult = DialogResult.OK
             Case 3      'ＰＤＦ出力
                 Dim objPdf As New PdfExport
                 objPdf.Export(rpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
-                Me.Close()
+                Me.DialogResult = DialogResult.OK
         End Select
     End Sub
 
