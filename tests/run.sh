@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Builds and runs the tests: starts the stand-in database with the sample data (reloaded),
-# and Xvfb when there is no display, then `dotnet test` under Mono.
+# and Xvfb with a window manager (openbox, as on a desktop) when there is no display, then
+# `dotnet test` under Mono.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 
@@ -9,6 +10,7 @@ if [ -z "${DISPLAY:-}" ]; then
     Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 &
     export DISPLAY=:97
     sleep 1
+    openbox >/dev/null 2>&1 &
 fi
 export LANG=ja_JP.UTF-8 DOTNET_CLI_UI_LANGUAGE=en
 # F6 prints to the default printer: a PDF printer of CUPS (cups-pdf).

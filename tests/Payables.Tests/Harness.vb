@@ -89,7 +89,7 @@ Friend Module Harness
                 Case "mFrmRptPrint"
                     If f.Visible AndAlso Not Reports.Contains(f) Then
                         Reports.Add(f)
-                        f.Close()
+                        f.DialogResult = DialogResult.Cancel
                     End If
             End Select
         Next

@@ -55,6 +55,7 @@ Public Class LegacyRouteTests
                        frm.gFrmプリント範囲_Out(7)
                    End Sub)
         SaveAs = Nothing
+        Assert.Empty(Reports)
         Dim strText As String = PdfText(strPdf)
         Assert.Contains("海野水産", strText)
         Assert.Contains("7,338", strText)

@@ -47,6 +47,8 @@ Public Class NewRouteTests
                        frm.gFrmプリント範囲_Out(6)
                    End Sub)
         Assert.Empty(Messages)
+        ' The report window ends itself once the job is sent: none is left for the user to close.
+        Assert.Empty(Reports)
         Dim dtmEnd As Date = Now.AddSeconds(30)
         Do While Directory.GetFiles(strDir).Length = intJobs AndAlso Now < dtmEnd
             Threading.Thread.Sleep(500)
@@ -65,6 +67,7 @@ Public Class NewRouteTests
                        frm.gFrmプリント範囲_Out(7)
                    End Sub)
         SaveAs = Nothing
+        Assert.Empty(Reports)
         Dim strText As String = PdfText(strPdf)
         Assert.Contains("仕入買掛チェックリスト", strText)
         Assert.Contains("山田商店", strText)
