@@ -87,7 +87,8 @@ Friend Module Harness
                         f.AcceptButton.PerformClick()
                     End If
                 Case "mFrmRptPrint"
-                    If f.Visible AndAlso Not Reports.Contains(f) Then
+                    ' A window that has set its own DialogResult (print, PDF) is ending itself: not one left open.
+                    If f.Visible AndAlso f.DialogResult = DialogResult.None AndAlso Not Reports.Contains(f) Then
                         Reports.Add(f)
                         f.DialogResult = DialogResult.Cancel
                     End If
