@@ -111,6 +111,25 @@ Friend Module Harness
         frm.gFrmプリント範囲_Lost(CInt(txt.Tag))
     End Sub
 
+    ''' <summary>Sets 対象年月 and 締日 as a user would.</summary>
+    Public Sub SetPeriod(ByVal frm As PayablesPrintForm, ByVal strYM As String, ByVal strSime As String)
+        Enter(frm, gFrmプリント範囲.txt年月From, strYM)
+        Enter(frm, gFrmプリント範囲.txtレポートFrom, strSime)
+    End Sub
+
+    ''' <summary>Runs the program for 2024/03, 締日 20, presses the key and saves what it writes as a new file of that name in the temp folder; returns its path.</summary>
+    Public Function SaveWithKey(ByVal intKey As Integer, ByVal strName As String) As String
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), strName)
+        File.Delete(strFile)
+        SaveAs = strFile
+        RunProgram(Sub(frm)
+                       SetPeriod(frm, "2024/03", "20")
+                       frm.gFrmプリント範囲_Out(intKey)
+                   End Sub)
+        SaveAs = Nothing
+        Return strFile
+    End Function
+
     ''' <summary>Runs a query on the stand-in database.</summary>
     Public Function Query(ByVal strSQL As String) As DataTable
         Dim obj As New clsTENPO.mclsTENPO With {.mcnnMate = New OracleConnection(ReadSetting("Xmlオラクル"))}

@@ -20,23 +20,9 @@ Public Class LegacyRouteTests
         If Not mprcLegacy.HasExited Then mprcLegacy.Kill()
     End Sub
 
-    Private Shared Sub SetPeriod(ByVal frm As PayablesPrintForm)
-        With gFrmプリント範囲
-            Enter(frm, .txt年月From, "2024/03")
-            Enter(frm, .txtレポートFrom, "20")
-        End With
-    End Sub
-
     <Fact>
     Public Sub F8_WritesTheCsvFromThePrintTable_ThenDropsTheWorkTables()
-        Dim strCsv As String = Path.Combine(Path.GetTempPath(), "payables-legacy.csv")
-        File.Delete(strCsv)
-        SaveAs = strCsv
-        RunProgram(Sub(frm)
-                       SetPeriod(frm)
-                       frm.gFrmプリント範囲_Out(8)
-                   End Sub)
-        SaveAs = Nothing
+        Dim strCsv As String = SaveWithKey(8, "payables-legacy.csv")
         Dim lines() As String = File.ReadAllLines(strCsv, Text.Encoding.GetEncoding("Shift_JIS"))
         Assert.Equal("101,山田商店,20,02/21～03/20,1833,146,2000,200,1000,80,2505,250,2833,226,4505,450,7338,676,", lines(2))
         Assert.StartsWith("102,海野水産,20,", lines(3))
@@ -47,14 +33,7 @@ Public Class LegacyRouteTests
 
     <Fact>
     Public Sub F7_WritesThePdf()
-        Dim strPdf As String = Path.Combine(Path.GetTempPath(), "payables-legacy.pdf")
-        File.Delete(strPdf)
-        SaveAs = strPdf
-        RunProgram(Sub(frm)
-                       SetPeriod(frm)
-                       frm.gFrmプリント範囲_Out(7)
-                   End Sub)
-        SaveAs = Nothing
+        Dim strPdf As String = SaveWithKey(7, "payables-legacy.pdf")
         Assert.Empty(Reports)
         Dim strText As String = PdfText(strPdf)
         Assert.Contains("海野水産", strText)
@@ -66,7 +45,7 @@ Public Class LegacyRouteTests
     Public Sub JYOKENWrite_WritesTheScreensConditions()
         Dim strLine As String = Nothing
         RunProgram(Sub(frm)
-                       SetPeriod(frm)
+                       SetPeriod(frm, "2024/03", "20")
                        gFrmプリント範囲.rbn1_2.Checked = True
                        frm.GetType().GetMethod("JYOKENWrite", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
                        strLine = File.ReadAllText(gStrJPath & gStrJFile)
@@ -79,7 +58,7 @@ Public Class LegacyRouteTests
     Public Sub MissingShareFolders_GiveTheProgramsMessage()
         Directory.Delete("Z:\SIIRE\GETDATA", True)
         RunProgram(Sub(frm)
-                       SetPeriod(frm)
+                       SetPeriod(frm, "2024/03", "20")
                        frm.gFrmプリント範囲_Out(5)
                    End Sub)
         Directory.CreateDirectory("Z:\SIIRE\GETDATA")

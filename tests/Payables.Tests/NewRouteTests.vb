@@ -1,13 +1,6 @@
 ''' <summary>Jobs 4 to 7: the new route (Xml実行環境 "1"), F5 to F8 on the sample data.</summary>
 Public Class NewRouteTests
 
-    Private Shared Sub SetPeriod(ByVal frm As PayablesPrintForm, ByVal strYM As String, ByVal strSime As String)
-        With gFrmプリント範囲
-            Enter(frm, .txt年月From, strYM)
-            Enter(frm, .txtレポートFrom, strSime)
-        End With
-    End Sub
-
     Private Shared Function Row(ByVal intSiire As Integer) As DataRow
         Return Mod新手法.gdtbPrint.Rows.Find(intSiire)
     End Function
@@ -59,14 +52,7 @@ Public Class NewRouteTests
     <Fact>
     Public Sub F7_WritesThePdf()
         SetRoute("1")
-        Dim strPdf As String = Path.Combine(Path.GetTempPath(), "payables-new.pdf")
-        File.Delete(strPdf)
-        SaveAs = strPdf
-        RunProgram(Sub(frm)
-                       SetPeriod(frm, "2024/03", "20")
-                       frm.gFrmプリント範囲_Out(7)
-                   End Sub)
-        SaveAs = Nothing
+        Dim strPdf As String = SaveWithKey(7, "payables-new.pdf")
         Assert.Empty(Reports)
         Dim strText As String = PdfText(strPdf)
         Assert.Contains("仕入買掛チェックリスト", strText)
@@ -78,14 +64,7 @@ Public Class NewRouteTests
     <Fact>
     Public Sub F8_WritesTheCsv()
         SetRoute("1")
-        Dim strCsv As String = Path.Combine(Path.GetTempPath(), "payables-new.csv")
-        File.Delete(strCsv)
-        SaveAs = strCsv
-        RunProgram(Sub(frm)
-                       SetPeriod(frm, "2024/03", "20")
-                       frm.gFrmプリント範囲_Out(8)
-                   End Sub)
-        SaveAs = Nothing
+        Dim strCsv As String = SaveWithKey(8, "payables-new.csv")
         Dim lines() As String = File.ReadAllLines(strCsv, Text.Encoding.GetEncoding("Shift_JIS"))
         Assert.Equal("仕入買掛チェックリスト(H0820NZY)", lines(0))
         Assert.StartsWith("仕入先,仕入先名,締日,期間,前月対象(8),前月税額(8),前月対象(10),", lines(1))
