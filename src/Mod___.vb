@@ -634,9 +634,9 @@ Module Mod新手法
             r("SIME") = strTax
             r("KIKAN") = strThisMonth
 
+            intTAXCOMP = CInt(r("TAXCOMP"))
             '軽減税率対応２（外税）
             If CInt(r("TAXKUBN")) <> 1 Then
-                intTAXCOMP = CInt(r("TAXCOMP"))
                 '前月額残額（今月額も同様）
                 dec対象額 = CDec(r("BEF_Z1_TAISYO"))
                 r("BEF_Z1_ZEIGAK") = fncRound(dec対象額 * gdecTaxRate2 / 100, 0, intTAXCOMP)

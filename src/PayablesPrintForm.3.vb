@@ -360,11 +360,9 @@ Partial Public Class PayablesPrintForm
                 ' 0000/00/20, which is not a date, and the From date is then left unchanged.
                 If IsDate(gFrmプリント範囲.txt日付To.Text) Then
                     Dim wk日付 As Date = gFrmプリント範囲.txt日付To.Text
-                    ' From is one month before To plus one day, so a 20th close covers the 21st of
-                    ' the prior month through the 20th. AddMonths clamps to the shorter month's
-                    ' last day. A To on the 31st after a 30-day month therefore gives the 30th
-                    ' plus one, which is the 1st of the To month.
-                    .txt日付From.Text = wk日付.AddMonths(-1).AddDays(+1).ToString("yyyy/MM/dd")
+                    ' From is the day after To, one month back, so a 20th close covers the 21st of
+                    ' the prior month through the 20th, and a month-end close the whole month.
+                    .txt日付From.Text = wk日付.AddDays(+1).AddMonths(-1).ToString("yyyy/MM/dd")
                 End If
                 ' Once a closing day is set, the date range is derived and locked. Only a zero
                 ' closing day reopens it for manual entry.

@@ -548,7 +548,8 @@ Partial Public Class PayablesPrintForm
                         Try
                             File.Delete(gStrKPath & gStrKFile)
                         Catch ex As Exception
-                            'エラーは無視する
+                            MessageBox.Show("前回のデータファイルを削除できません。原因確認後再実行してください。", "実行エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                            Exit Sub
                         End Try
                     End If
                     '旧環境への書込
@@ -653,7 +654,7 @@ Partial Public Class PayablesPrintForm
         Try
             ' The file is overwritten, not appended, and written as ASCII. All fields are digits,
             ' so nothing is lost in encoding.
-            Dim JYOKENsw As New StreamWriter(Trim(gStrJPath) & Trim(gStrJFile), False, System.Text.Encoding.ASCII)
+            Using JYOKENsw As New StreamWriter(Trim(gStrJPath) & Trim(gStrJFile), False, System.Text.Encoding.ASCII)
             strDATA = ""
             '開始店舗
             strRecord = CInt(gFrmプリント範囲.txt店舗From.Text)
@@ -704,6 +705,7 @@ Partial Public Class PayablesPrintForm
             JYOKENsw.WriteLine(strDATA)
             JYOKENsw.Close()
             JYOKENsw.Dispose()
+            End Using
         Catch ex As Exception
             Exit Function
         End Try
@@ -711,14 +713,19 @@ Partial Public Class PayablesPrintForm
     End Function
     Private Function KaikakeDataMake() As Boolean
         KaikakeDataMake = False
-' Polls every 10 seconds until the data file from the legacy system appears, with no attempt
-' limit. It runs on the calling UI thread, so the form stays unresponsive while it waits.
+        Dim intWait As Integer = 0
+' Polls every 10 seconds until the data file from the legacy system appears, for at most 10
+' minutes and while the share is there; else False. It runs on the calling UI thread, so the
+' form stays unresponsive while it waits.
 IsKaikakeFile:
         If File.Exists(gStrKPath & gStrKFile) Then
             'OK
-        Else
+        ElseIf intWait < 60 And Directory.Exists("Z:\SIIRE\GETDATA") Then
             Threading.Thread.Sleep(10000)
+            intWait = intWait + 1
             GoTo IsKaikakeFile
+        Else
+            Exit Function
         End If
         ' An empty data file means nothing matched the conditions. The file is deleted so the next
         ' run waits for a fresh one. True is still returned, so the caller shows no second error

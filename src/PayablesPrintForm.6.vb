@@ -31,18 +31,17 @@ Partial Public Class PayablesPrintForm
 		Call gFrmプリント範囲.Refresh()
 		
 		'ワークテーブル作成
-		If Not CreateTempTable() Then Exit Sub
+		If Not CreateTempTable() Then GoTo ワークテーブル削除
 		gFrmプリント範囲.CntFP.mcntFPstrMsg = "処理中です。しばらくお待ちください。(4/6)"
 		gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 		Call gFrmプリント範囲.Refresh()
-		' Any failed step exits here, before the DROP statements. The work tables and the CSV file
-		' are removed only when every step succeeds.
-		If Not InsertKaikake1() Then Exit Sub
+		' Any failed step goes on to the DROP statements, so no work table is left for the next run.
+		If Not InsertKaikake1() Then GoTo ワークテーブル削除
 		gFrmプリント範囲.CntFP.mcntFPstrMsg = "処理中です。しばらくお待ちください。(5/6)"
 		gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 		Call gFrmプリント範囲.Refresh()
-		If Not InsertKaikake2() Then Exit Sub
-		If Not InsertPrintTable() Then Exit Sub
+		If Not InsertKaikake2() Then GoTo ワークテーブル削除
+		If Not InsertPrintTable() Then GoTo ワークテーブル削除
 		
 		gFrmプリント範囲.CntFP.mcntFPstrMsg = "処理中です。しばらくお待ちください。(6/6)"
 		gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
@@ -86,6 +85,7 @@ Partial Public Class PayablesPrintForm
 		
 		
 		'----------------------------------------------------
+ワークテーブル削除:
 		'ワークテーブル「SIIRE_NZY_WORK1,SIIRE_NZY_WORK2,SIIRE_NZY_PRINT」を削除
 		Dim strSQL As String
 		Dim snmRc As Boolean
@@ -348,9 +348,10 @@ Partial Public Class PayablesPrintForm
 				MyReader.Close()
 			End Try
 		Catch ex As Exception
-			' Rows read before the error stay in csvRecords, so the caller still goes on with
-			' them.
+			' Rows read before the error are dropped, so the caller makes no report of part of
+			' the file.
 			MsgBox("CsvRead Error!!! カウンタ=" & pCnt)
+			csvRecords.Clear()
 		End Try
 		
 	End Sub
@@ -388,9 +389,8 @@ Partial Public Class PayablesPrintForm
 				'ＣＳＶの行数分、買掛データワークテーブルに挿入する
 				'列：仕入コード(0)、支払締日1(2)、支払締日2(3)、年月日(4)、区分(5)、JAN(6)、名称(1)、DKEI(7)、UKEI(8)
 				rec = CType(csvRecords.Item(i), String())
-				' A row with fewer than nine fields throws an index error here. That ends the
-				' whole loop through the Catch instead of skipping the one row.
-				If Not IsNumericField(rec(0)) OrElse Not IsNumericField(rec(2)) OrElse Not IsNumericField(rec(3)) _
+				' A row with fewer than nine fields is skipped like one with a bad number.
+				If rec.Length < 9 OrElse Not IsNumericField(rec(0)) OrElse Not IsNumericField(rec(2)) OrElse Not IsNumericField(rec(3)) _
 					OrElse Not IsNumericField(rec(4)) OrElse Not IsNumericField(rec(5)) OrElse Not IsNumericField(rec(6)) _
 					OrElse Not Decimal.TryParse(rec(7), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, dkei) _
 					OrElse Not Decimal.TryParse(rec(8), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, ukei) Then

@@ -337,6 +337,7 @@ Partial Public Class PayablesPrintForm
                         b対象SMT = CStr(CInt(s標準対象計) + CInt(s軽減対象計))
                         b税額SMT = CStr(CInt(s標準税額計) + CInt(s軽減税額計))
                     End If
+                    mdrdMate2.Close()
 
                     If gFrmプリント範囲.rbn2_1.Checked And CInt(b対象SMT) = 0 And CInt(b税額SMT) = 0 Then
                         '合計がゼロの仕入先はワークへ挿入しない
@@ -389,6 +390,7 @@ Partial Public Class PayablesPrintForm
                                 Exit Function
                             End If
                         Catch ex As Exception
+                            MsgBox("InsertPrintTable Error!!! " & ex.Message)
                             Exit Function
                         End Try
                     End If
@@ -398,7 +400,10 @@ Partial Public Class PayablesPrintForm
             End If
 
         Catch ex As Exception
+            MsgBox("InsertPrintTable Error!!! " & ex.Message)
             Exit Function
+        Finally
+            If mdrdMate1 IsNot Nothing Then mdrdMate1.Close()
         End Try
 
         InsertPrintTable = True

@@ -192,38 +192,37 @@ Partial Public Class PayablesPrintForm
         If Trim(gJikkouK) <> "1" Then
 
             ' Oracle stores unquoted table names in upper case, so the literal must match that
-            ' case. The drop runs only when exactly one row matches. A count of 0, or more than
-            ' one, skips it.
+            ' case. The drop runs when any row matches; a count of 0 skips it.
             strSQL = "SELECT COUNT(*) AS CNT FROM dba_tables " _
                    & "WHERE table_name = 'SIIRE_NZY_WORK1'"
 
-            ' Any failed read or drop leaves the handler at once. The later tables, the settings
-            ' save, the connection close and the release of the shared objects are then all
-            ' skipped.
+            ' A failed read or drop goes on to the next table, then to the settings save, the
+            ' connection close and the release of the shared objects.
             blnRtn = FncSQL_Read(strSQL)
             If blnRtn = False Then
-                Exit Sub
+                GoTo WORK2確認
             End If
 
             ' The reader that FncSQL_Read leaves in mdrdMate1 is reused for every check. It is
             ' closed after each one, before the next query.
             If mdrdMate1.Read = True Then
-                If CInt(mdrdMate1("CNT").ToString()) = 1 Then
-                    ' An exception from the drop also ends the handler quietly, with the same
-                    ' skipped steps as a failed read.
+                If CInt(mdrdMate1("CNT").ToString()) >= 1 Then
+                    ' An exception from the drop goes on the same way as a failed drop.
                     Try
                         strSQL = "DROP TABLE SIIRE_NZY_WORK1 "
                         blnRtn = FncSQL_Exec(strSQL)
                         If blnRtn = False Then
-                            Exit Sub
+                            GoTo WORK1閉
                         End If
                     Catch
-                        Exit Sub
+                        GoTo WORK1閉
                     End Try
                 End If
             End If
 
+WORK1閉:
             mdrdMate1.Close()
+WORK2確認:
 
 
             strSQL = "SELECT COUNT(*) AS CNT FROM dba_tables " _
@@ -231,24 +230,26 @@ Partial Public Class PayablesPrintForm
 
             blnRtn = FncSQL_Read(strSQL)
             If blnRtn = False Then
-                Exit Sub
+                GoTo PRINT確認
             End If
 
             If mdrdMate1.Read = True Then
-                If CInt(mdrdMate1("CNT").ToString()) = 1 Then
+                If CInt(mdrdMate1("CNT").ToString()) >= 1 Then
                     Try
                         strSQL = "DROP TABLE SIIRE_NZY_WORK2 "
                         blnRtn = FncSQL_Exec(strSQL)
                         If blnRtn = False Then
-                            Exit Sub
+                            GoTo WORK2閉
                         End If
                     Catch
-                        Exit Sub
+                        GoTo WORK2閉
                     End Try
                 End If
             End If
 
+WORK2閉:
             mdrdMate1.Close()
+PRINT確認:
 
             strSQL = "SELECT COUNT(*) AS CNT FROM dba_tables " _
                    & "WHERE table_name = 'SIIRE_NZY_PRINT'"
@@ -256,25 +257,27 @@ Partial Public Class PayablesPrintForm
 
             blnRtn = FncSQL_Read(strSQL)
             If blnRtn = False Then
-                Exit Sub
+                GoTo 後処理
             End If
 
             If mdrdMate1.Read = True Then
-                If CInt(mdrdMate1("CNT").ToString()) = 1 Then
+                If CInt(mdrdMate1("CNT").ToString()) >= 1 Then
                     Try
                         strSQL = "DROP TABLE SIIRE_NZY_PRINT "
                         blnRtn = FncSQL_Exec(strSQL)
                         If blnRtn = False Then
-                            Exit Sub
+                            GoTo PRINT閉
                         End If
                     Catch
-                        Exit Sub
+                        GoTo PRINT閉
                     End Try
                 End If
             End If
 
+PRINT閉:
             mdrdMate1.Close()
 
+後処理:
             csvRecords.Remove(csvRecords)
         End If
             
@@ -304,7 +307,7 @@ Partial Public Class PayablesPrintForm
 
         End If
 
-        ' The shared objects are released even when the work-table cleanup was skipped.
+        ' The shared objects are released even when a work table could not be dropped.
         gobjCommDB = Nothing
         gobjTenpo = Nothing
         gobjBumon = Nothing

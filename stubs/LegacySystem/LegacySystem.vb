@@ -42,7 +42,7 @@ Module LegacySystem
             Else
                 dtmTo = dtm月初.AddMonths(1).AddDays(-1)
             End If
-            dtmFrom = dtmTo.AddMonths(-1).AddDays(1)
+            dtmFrom = dtmTo.AddDays(1).AddMonths(-1)
         End If
 
         Dim sb As New StringBuilder

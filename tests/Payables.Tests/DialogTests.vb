@@ -17,7 +17,7 @@ Public Class DialogTests
                            lst.Add(.txt日付From.Enabled.ToString() & .txt日付To.Enabled.ToString())
                        End With
                    End Sub)
-        Assert.Equal({"2024/02/21-2024/03/20-False", "99-2024/03/01-2024/03/31", "2024/01/30-2024/02/29", "TrueTrue"}, lst)
+        Assert.Equal({"2024/02/21-2024/03/20-False", "99-2024/03/01-2024/03/31", "2024/02/01-2024/02/29", "TrueTrue"}, lst)
     End Sub
 
     <Fact>

@@ -99,6 +99,65 @@ Public Class LegacyRouteTests
     End Sub
 
     <Fact>
+    Public Sub CSVRead_BadLine_MakesNoReportOfPartOfTheFile()
+        mprcLegacy.Kill()
+        RunProgram(Sub(frm)
+                       File.WriteAllLines(gStrKPath & gStrKFile,
+                           {"101,山田商店,20,0,20240305,1,4901000000011,3005,4200",
+                            "102,""海野""水産,20,99,20240304,1,4901000000028,105,150"}, Text.Encoding.GetEncoding(932))
+                       SetPeriod(frm, "2024/03", "20")
+                       frm.GetType().GetField("FncKey", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, 5)
+                       frm.GetType().GetMethod("KaikakeDataMain", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                       File.Delete(gStrKPath & gStrKFile)
+                   End Sub)
+        Assert.StartsWith("CsvRead Error!!!", Messages.Single())
+        Assert.Empty(Reports)
+    End Sub
+
+    <Fact>
+    Public Sub FailedRun_LeavesNoWorkTablesForTheNext()
+        ' The first run fails at CREATE TABLE SIIRE_NZY_PRINT; the second finds no table in its way.
+        Query("CREATE TABLE SIIRE_NZY_PRINT (SIIRE NUMERIC(6))")
+        RunProgram(Sub(frm)
+                       SetPeriod(frm, "2024/03", "20")
+                       frm.gFrmプリント範囲_Out(5)
+                       frm.gFrmプリント範囲_Out(5)
+                   End Sub)
+        Assert.Single(Reports)
+    End Sub
+
+    <Fact>
+    Public Sub DataFileWait_EndsWhenTheShareIsGone()
+        mprcLegacy.Kill()
+        ' The share goes once the conditions file is written; should the wait go on, the data file
+        ' comes 25 seconds later.
+        Dim evtDone As New Threading.ManualResetEvent(False)
+        Dim thr As New Threading.Thread(
+            Sub()
+                Do Until File.Exists("Z:\SIIRE\SETTING\JYOKEN.INI")
+                    Threading.Thread.Sleep(100)
+                Loop
+                Directory.Delete("Z:\SIIRE\GETDATA", True)
+                Dim blnDone As Boolean = evtDone.WaitOne(25000)
+                Directory.CreateDirectory("Z:\SIIRE\GETDATA")
+                If Not blnDone Then File.WriteAllText("Z:\SIIRE\GETDATA\SRSEND.CSV", "101,山田商店,20,0,20240305,1,4901000000011,3005,4200")
+            End Sub)
+        Try
+            RunProgram(Sub(frm)
+                           SetPeriod(frm, "2024/03", "20")
+                           thr.Start()
+                           frm.gFrmプリント範囲_Out(5)
+                       End Sub)
+        Finally
+            evtDone.Set()
+            thr.Join()
+            File.Delete("Z:\SIIRE\SETTING\JYOKEN.INI")
+        End Try
+        Assert.Equal("仕入先別税率別集計表用データの作成に失敗しました。原因確認後再実行してください。", Messages.Last())
+        Assert.Empty(Reports)
+    End Sub
+
+    <Fact>
     Public Sub F1_DropsLeftOverWorkTables()
         Query("CREATE TABLE SIIRE_NZY_WORK1 (SIIRE NUMERIC(6))")
         RunProgram(Sub(frm) Return)

@@ -21,8 +21,9 @@ Public Class NewRouteTests
                       "SGK_ZS_TAISYO", "SGK_ZS_ZEIGAK"}.Select(Function(c) CDec(r(c))).ToArray())
         Assert.Equal("20", r("SIME"))
         Assert.Equal("02/21～03/20", r("KIKAN"))
-        ' 102 (slip unit): tax per slip, 105 at 8% twice gives 8 + 8.
-        Assert.Equal({16D, 16D, 25D, 660D}, {"BEF_Z1_ZEIGAK", "AFT_Z1_ZEIGAK", "AFT_Z2_ZEIGAK", "SGK_ZS_TAISYO"}.Select(Function(c) CDec(Row(102)(c))).ToArray())
+        ' 102 (slip unit): tax per slip, 105 at 8% twice gives 8 + 8; its totals are rounded by its
+        ' own rule (四捨五入: 24.5 → 25), not that of 101 before it.
+        Assert.Equal({16D, 16D, 25D, 25D, 665D}, {"BEF_Z1_ZEIGAK", "AFT_Z1_ZEIGAK", "AFT_Z2_ZEIGAK", "ZGK_Z2_ZEIGAK", "SGK_ZS_TAISYO"}.Select(Function(c) CDec(Row(102)(c))).ToArray())
         ' 104 has no purchases but a balance; 106 has neither and is left out.
         Assert.Equal(18000D, CDec(Row(104)("ZAN")))
         Assert.Null(Row(106))
@@ -70,6 +71,17 @@ Public Class NewRouteTests
         Assert.StartsWith("仕入先,仕入先名,締日,期間,前月対象(8),前月税額(8),前月対象(10),", lines(1))
         Assert.Equal("101,山田商店,20,02/21～03/20,1833,147,2000,200,1000,80,2505,250,2833,227,4505,450,7338,677,", lines(2))
         Assert.Equal(5, lines.Length)
+        ' By name, after 106 (no purchases, no balance) is pruned.
+        File.Delete(strCsv)
+        SaveAs = strCsv
+        RunProgram(Sub(frm)
+                       SetPeriod(frm, "2024/03", "20")
+                       gFrmプリント範囲.rbn1_2.Checked = True
+                       frm.gFrmプリント範囲_Out(8)
+                   End Sub)
+        SaveAs = Nothing
+        lines = File.ReadAllLines(strCsv, Text.Encoding.GetEncoding("Shift_JIS"))
+        Assert.Equal({"102", "101", "104"}, lines.Skip(2).Select(Function(l) l.Split(","c)(0)))
     End Sub
 
     <Fact>
