@@ -117,13 +117,14 @@ Friend Module Harness
         Enter(frm, gFrmプリント範囲.txtレポートFrom, strSime)
     End Sub
 
-    ''' <summary>Runs the program for 2024/03, 締日 20, presses the key and saves what it writes as a new file of that name in the temp folder; returns its path.</summary>
-    Public Function SaveWithKey(ByVal intKey As Integer, ByVal strName As String) As String
+    ''' <summary>Runs the program for 2024/03, 締日 20 (in name order when asked), presses the key and saves what it writes as a new file of that name in the temp folder; returns its path.</summary>
+    Public Function SaveWithKey(ByVal intKey As Integer, ByVal strName As String, Optional ByVal blnByName As Boolean = False) As String
         Dim strFile As String = Path.Combine(Path.GetTempPath(), strName)
         File.Delete(strFile)
         SaveAs = strFile
         RunProgram(Sub(frm)
                        SetPeriod(frm, "2024/03", "20")
+                       If blnByName Then gFrmプリント範囲.rbn1_2.Checked = True
                        frm.gFrmプリント範囲_Out(intKey)
                    End Sub)
         SaveAs = Nothing

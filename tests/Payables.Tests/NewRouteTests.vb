@@ -72,15 +72,7 @@ Public Class NewRouteTests
         Assert.Equal("101,山田商店,20,02/21～03/20,1833,147,2000,200,1000,80,2505,250,2833,227,4505,450,7338,677,", lines(2))
         Assert.Equal(5, lines.Length)
         ' By name, after 106 (no purchases, no balance) is pruned.
-        File.Delete(strCsv)
-        SaveAs = strCsv
-        RunProgram(Sub(frm)
-                       SetPeriod(frm, "2024/03", "20")
-                       gFrmプリント範囲.rbn1_2.Checked = True
-                       frm.gFrmプリント範囲_Out(8)
-                   End Sub)
-        SaveAs = Nothing
-        lines = File.ReadAllLines(strCsv, Text.Encoding.GetEncoding("Shift_JIS"))
+        lines = File.ReadAllLines(SaveWithKey(8, "payables-new.csv", True), Text.Encoding.GetEncoding("Shift_JIS"))
         Assert.Equal({"102", "101", "104"}, lines.Skip(2).Select(Function(l) l.Split(","c)(0)))
     End Sub
 
