@@ -4,11 +4,7 @@ Option Explicit On
 Partial Public Class PayablesPrintForm
 	Inherits System.Windows.Forms.Form
 	
-    ''' <summary>
-    ''' These values serve three roles in this class: strData column indexes 18 to 30, message
-    ''' numbers passed to FncGET_MSG, and control indexes in the Lost and Got handlers. Changing one
-    ''' value changes all three uses.
-    ''' </summary>
+    'テキストBoxFrom/To用Tag定義(入力項目)の続き
     Private Const C_得意先F As Integer = 19
     Private Const C_クラスF As Integer = 23
     Private Const C_委託F As Integer = 25
@@ -43,19 +39,19 @@ Partial Public Class PayablesPrintForm
             .mstrHeaderNm15 = strData(15)
             .mstrHeaderNm16 = strData(16)
             .mstrHeaderNm17 = strData(17)
-            .mstrHeaderNm18 = strData(C_商品T)
-            .mstrHeaderNm19 = strData(C_得意先F)
-            .mstrHeaderNm20 = strData(C_得意先T)
-            .mstrHeaderNm21 = strData(C_担当者F)
-            .mstrHeaderNm22 = strData(C_担当者T)
-            .mstrHeaderNm23 = strData(C_クラスF)
-            .mstrHeaderNm24 = strData(C_クラスT)
-            .mstrHeaderNm25 = strData(C_委託F)
-            .mstrHeaderNm26 = strData(C_委託T)
-            .mstrHeaderNm27 = strData(C_レポートF)
-            .mstrHeaderNm28 = strData(C_レポートT)
-            .mstrHeaderNm29 = strData(C_レジF)
-            .mstrHeaderNm30 = strData(C_レジT)
+            .mstrHeaderNm18 = strData(18)
+            .mstrHeaderNm19 = strData(19)
+            .mstrHeaderNm20 = strData(20)
+            .mstrHeaderNm21 = strData(21)
+            .mstrHeaderNm22 = strData(22)
+            .mstrHeaderNm23 = strData(23)
+            .mstrHeaderNm24 = strData(24)
+            .mstrHeaderNm25 = strData(25)
+            .mstrHeaderNm26 = strData(26)
+            .mstrHeaderNm27 = strData(27)
+            .mstrHeaderNm28 = strData(28)
+            .mstrHeaderNm29 = strData(29)
+            .mstrHeaderNm30 = strData(30)
         End With
     End Sub
 
@@ -81,19 +77,19 @@ Partial Public Class PayablesPrintForm
             .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
             .mintchkNm3_Y = CInt(strData(17))
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = CBool(strData(C_得意先F))
-            .mintchkNm4_X = CInt(strData(C_得意先T))
-            .mintchkNm4_Y = CInt(strData(C_担当者F))
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = CBool(strData(C_クラスF))
-            .mintchkNm5_X = CInt(strData(C_クラスT))
-            .mintchkNm5_Y = CInt(strData(C_委託F))
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = CBool(strData(C_レポートF))
-            .mintchkNm6_X = CInt(strData(C_レポートT))
-            .mintchkNm6_Y = CInt(strData(C_レジF))
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = CBool(strData(19))
+            .mintchkNm4_X = CInt(strData(20))
+            .mintchkNm4_Y = CInt(strData(21))
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = CBool(strData(23))
+            .mintchkNm5_X = CInt(strData(24))
+            .mintchkNm5_Y = CInt(strData(25))
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = CBool(strData(27))
+            .mintchkNm6_X = CInt(strData(28))
+            .mintchkNm6_Y = CInt(strData(29))
+            .mstrchkNm6 = strData(30)
 
             ' The _Chk flags are only ever set here, never cleared, so each entry must start with
             ' them False.
@@ -109,15 +105,15 @@ Partial Public Class PayablesPrintForm
                 .mblnchkNm3_Chk = True
             End If
 
-            If CInt(strData(C_得意先F)) = 2 Then
+            If CInt(strData(19)) = 2 Then
                 .mblnchkNm4_Chk = True
             End If
 
-            If CInt(strData(C_クラスF)) = 2 Then
+            If CInt(strData(23)) = 2 Then
                 .mblnchkNm5_Chk = True
             End If
 
-            If CInt(strData(C_レポートF)) = 2 Then
+            If CInt(strData(27)) = 2 Then
                 .mblnchkNm6_Chk = True
             End If
         End With
@@ -142,19 +138,19 @@ Partial Public Class PayablesPrintForm
             .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
             .mintchkNm3_Y = CInt(strData(17))
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = CBool(strData(C_得意先F))
-            .mintchkNm4_X = CInt(strData(C_得意先T))
-            .mintchkNm4_Y = CInt(strData(C_担当者F))
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = CBool(strData(C_クラスF))
-            .mintchkNm5_X = CInt(strData(C_クラスT))
-            .mintchkNm5_Y = CInt(strData(C_委託F))
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = CBool(strData(C_レポートF))
-            .mintchkNm6_X = CInt(strData(C_レポートT))
-            .mintchkNm6_Y = CInt(strData(C_レジF))
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = CBool(strData(19))
+            .mintchkNm4_X = CInt(strData(20))
+            .mintchkNm4_Y = CInt(strData(21))
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = CBool(strData(23))
+            .mintchkNm5_X = CInt(strData(24))
+            .mintchkNm5_Y = CInt(strData(25))
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = CBool(strData(27))
+            .mintchkNm6_X = CInt(strData(28))
+            .mintchkNm6_Y = CInt(strData(29))
+            .mstrchkNm6 = strData(30)
 
             ' Radio buttons allow one selection, so only the first slot whose flag is 2 is marked
             ' checked.
@@ -164,11 +160,11 @@ Partial Public Class PayablesPrintForm
                 .mblnchkNm2_Chk = True
             ElseIf CInt(strData(15)) = 2 Then
                 .mblnchkNm3_Chk = True
-            ElseIf CInt(strData(C_得意先F)) = 2 Then
+            ElseIf CInt(strData(19)) = 2 Then
                 .mblnchkNm4_Chk = True
-            ElseIf CInt(strData(C_クラスF)) = 2 Then
+            ElseIf CInt(strData(23)) = 2 Then
                 .mblnchkNm5_Chk = True
-            ElseIf CInt(strData(C_レポートF)) = 2 Then
+            ElseIf CInt(strData(27)) = 2 Then
                 .mblnchkNm6_Chk = True
             End If
 
@@ -198,7 +194,7 @@ Partial Public Class PayablesPrintForm
             .mintNnsMaxByte = CInt(strData(15))
             .mintCopyFlag = CInt(strData(16))
             .mstrMemo1 = CStr(strData(17))
-            .mstrMemo2 = CStr(strData(C_商品T))
+            .mstrMemo2 = CStr(strData(18))
         End With
     End Sub
 #End Region
@@ -303,8 +299,8 @@ Partial Public Class PayablesPrintForm
             ' leave event recalculates again.
             If .mblnChk_Cancel = False Then
                 Select Case e
-                    ' Leaving control 3 or the closing-day control re-derives the date range.
-                    Case 3, C_レポートF
+                    ' Leaving the year-month or the closing-day box re-derives the date range.
+                    Case C_年月F, C_レポートF
                         Call Sub締日処理()
                 End Select
             End If
@@ -332,9 +328,9 @@ Partial Public Class PayablesPrintForm
                 .txt日付To.Enabled = True
                 .cbo日付To.Enabled = True
             Else
-                ' Closing days from 1 up to C_レポートT minus one are used as the literal day of the
-                ' month. Any larger value is treated as month end.
-                If tmp売上日 < C_レポートT Then
+                ' Closing days from 1 to 27 are used as the literal day of the month. Any larger
+                ' value is treated as month end.
+                If tmp売上日 < 28 Then
                     intMonth = tmp売上年月 * 100 + tmp売上日
                     .txt日付To.Text = Format(intMonth, "0000/00/00")
                 Else
@@ -471,7 +467,7 @@ Partial Public Class PayablesPrintForm
         With gobjCommDB
             ' The message is set before the save dialog opens, so the prompt shows while the file
             ' is chosen.
-            If .FncGET_MSG(C_委託T, C_委託T) Then
+            If .FncGET_MSG(26, 26) Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
         End With
@@ -515,7 +511,7 @@ Partial Public Class PayablesPrintForm
                 ' cancelled or failed export keeps the previous path.
                 If ΩExc = True Then
                     With gobjCommDB
-                        If .FncGET_MSG(C_レポートF, C_レポートF) Then
+                        If .FncGET_MSG(27, 27) Then
                             gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                         End If
                     End With
@@ -527,7 +523,7 @@ Partial Public Class PayablesPrintForm
             'キャンセル
         ElseIf intStatus = 1 Then
             With gobjCommDB
-                If .FncGET_MSG(C_担当者F, C_担当者F) Then
+                If .FncGET_MSG(21, 21) Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
@@ -535,7 +531,7 @@ Partial Public Class PayablesPrintForm
             'エラー
         ElseIf intStatus = 2 Then
             With gobjCommDB
-                If .FncGET_MSG(C_クラスF, C_クラスF) Then
+                If .FncGET_MSG(23, 23) Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
@@ -543,7 +539,7 @@ Partial Public Class PayablesPrintForm
         Else
             'その他
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) Then
+                If .FncGET_MSG(20, 20) Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
@@ -569,7 +565,7 @@ Partial Public Class PayablesPrintForm
             End If
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) Then
+                If .FncGET_MSG(20, 20) Then
                     Call MsgBox(.mstrMsg_1)
                 End If
             End With
@@ -635,7 +631,7 @@ Partial Public Class PayablesPrintForm
             fncCSV_Write_Title = True
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) Then
+                If .FncGET_MSG(20, 20) Then
                     Call MsgBox(.mstrMsg_1)
                 End If
             End With

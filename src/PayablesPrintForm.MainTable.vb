@@ -54,12 +54,12 @@ Partial Public Class PayablesPrintForm
             strLineData = strLineData & mdrdMate1.Item("SGK_ZS_ZEIGAK").ToString & ","
 
 
-            ' The first write failure shows message C_得意先T, stops the loop and makes the function
+            ' The first write failure shows message 20, stops the loop and makes the function
             ' return False. Rows after that one are not written.
             If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strLineData) = True Then
             Else
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                    If .FncGET_MSG(20, 20) = True Then
                         MsgBox(.mstrMsg_1)
                     End If
                 End With

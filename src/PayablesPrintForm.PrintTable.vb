@@ -153,7 +153,7 @@ Partial Public Class PayablesPrintForm
                     w基準年月日 = ""
 
                     '今月分開始日、終了日（チェックがある場合）
-                    If CInt(gFrmプリント範囲.txtレポートFrom.Text) > 0 And CInt(gFrmプリント範囲.txtレポートFrom.Text) < C_レジF Then
+                    If CInt(gFrmプリント範囲.txtレポートFrom.Text) > 0 And CInt(gFrmプリント範囲.txtレポートFrom.Text) < 29 Then
                         d締日 = CDate(Mid(gFrmプリント範囲.txt年月From.Text, 1, 7) + "/01")
                         w締め日 = Replace(DateAdd("d", -1, d締日), "/", "")
 
@@ -167,7 +167,7 @@ Partial Public Class PayablesPrintForm
 
                         w基準年月日 = Replace(Trim(gFrmプリント範囲.txt年月From.Text), "/", "") & String.Format("{0:00}", CInt(gFrmプリント範囲.txtレポートFrom.Text))
 
-                    ElseIf CInt(gFrmプリント範囲.txtレポートFrom.Text) > C_レポートT Then
+                    ElseIf CInt(gFrmプリント範囲.txtレポートFrom.Text) > 28 Then
                         'レジレシート（チェックがある場合）
                         w基準発行日 = "99999999"
                         w締め日 = "99999999"
@@ -224,7 +224,7 @@ Partial Public Class PayablesPrintForm
                     End If
 
                     If CInt(gFrmプリント範囲.txtレポートFrom.Text) = 0 Then
-                        If CInt(w指定締日) < C_レジF Then
+                        If CInt(w指定締日) < 29 Then
                             d締日 = gFrmプリント範囲.txt年月From.Text & "/01"
                             d締日 = DateAdd("d", -1, d締日)
 
@@ -234,7 +234,7 @@ Partial Public Class PayablesPrintForm
                             印字期間Ｆ = Mid(w基準発行日P1, 5, 2) + "/" + Mid(w基準発行日P1, 7, 2) + "～" + Mid(w基準年月日, 5, 2) + "/" + Mid(w基準年月日, 7, 2)
                         End If
 
-                    ElseIf CInt(gFrmプリント範囲.txtレポートFrom.Text) > 0 And CInt(gFrmプリント範囲.txtレポートFrom.Text) < C_レジF Then
+                    ElseIf CInt(gFrmプリント範囲.txtレポートFrom.Text) > 0 And CInt(gFrmプリント範囲.txtレポートFrom.Text) < 29 Then
                         印字期間Ｆ = Mid(w基準発行日, 5, 2) + "/" + Mid(w基準発行日, 7, 2) + "～" + Mid(w基準年月日, 5, 2) + "/" + Mid(w基準年月日, 7, 2)
 
                     Else

@@ -137,8 +137,8 @@ Partial Public Class PayablesPrintForm
             .CntFP.mcntFPcolFColor(17) = Color.Black               'fg=Color
 
 
-            ' Only slots 1 to C_クラスT are copied, so slot 0, set True above, never reaches Fkey.
-            For i = 1 To C_クラスT
+            ' Only slots 1 to 24 are copied, so slot 0, set True above, never reaches Fkey.
+            For i = 1 To 24
                 .Fkey(i) = .CntFP.mcntFPintF_FUNC(i)
             Next
 

@@ -8,10 +8,6 @@ Partial Public Class PayablesPrintForm
     Inherits Form
 
     Private Const C_担当者F As Integer = 21
-    ''' <summary>
-    ''' Also used as the closing-day threshold 29 in JYOKENWrite_New, so changing it for the PDF
-    ''' message changes that query too.
-    ''' </summary>
     Private Const C_レジF As Integer = 29
     Private Const C_得意先T As Integer = 20
     Private Const C_担当者T As Integer = 22
@@ -147,7 +143,7 @@ Partial Public Class PayablesPrintForm
         End If
         If CInt(gFrmプリント範囲.txtレポートFrom.Text) <> 0 Then
             '締日が指定された時
-            If CInt(gFrmプリント範囲.txtレポートFrom.Text) < C_レジF Then
+            If CInt(gFrmプリント範囲.txtレポートFrom.Text) < 29 Then
                 ' A closing day below 29 matches suppliers whose first or second closing day
                 ' equals it; 29 and above is one month-end group, matching any supplier with a
                 ' closing day of 29 or more, 99 included.
@@ -448,25 +444,25 @@ Partial Public Class PayablesPrintForm
         prm_com = Nothing
 
         Flg = gobjCommDB.mintCSV_Write_Status
-        ' Status 0 shows message C_レジF, 1 C_担当者F, 2 C_担当者T and any other C_得意先T; the message is
+        ' Status 0 shows message 29, 1 message 21, 2 message 22 and any other message 20; the message is
         ' displayed even if its lookup fails, keeping whatever text was set before.
         If Flg = 0 Then
-            If gobjCommDB.FncGET_MSG(C_レジF, C_レジF) Then
+            If gobjCommDB.FncGET_MSG(29, 29) Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         ElseIf Flg = 1 Then
-            If gobjCommDB.FncGET_MSG(C_担当者F, C_担当者F) Then
+            If gobjCommDB.FncGET_MSG(21, 21) Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         ElseIf Flg = 2 Then
-            If gobjCommDB.FncGET_MSG(C_担当者T, C_担当者T) Then
+            If gobjCommDB.FncGET_MSG(22, 22) Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         Else
-            If gobjCommDB.FncGET_MSG(C_得意先T, C_得意先T) Then
+            If gobjCommDB.FncGET_MSG(20, 20) Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
