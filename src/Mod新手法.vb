@@ -153,14 +153,14 @@ Module Mod新手法
         dtbData = GetData締日指定(lst伝票単位仕入先, False) '当月のデータ抽出（締日指定）
         ToPrintTable(dtbData, False)
 
-        Dim intZandaka As Boolean = SetTaxPrice()
+        Dim blnZandaka As Boolean = SetTaxPrice()
 
         ' Dumps the table before zero rows are removed.
         SaveFile("_4_最終", gdtbPrint)
 
         ' Rows are dropped only when SetTaxPrice reported a zero one; with rbn2_1 off nothing is
         ' removed here.
-        If intZandaka = True Then '繰越残高の表示がある時、繰越を取得し残高の無い当月支払のみのデータは削除する
+        If blnZandaka = True Then '繰越残高の表示がある時、繰越を取得し残高の無い当月支払のみのデータは削除する
 
             Dim dtbBack As DataTable = gdtbPrint.Clone
             For Each R As DataRow In gdtbPrint.Rows
@@ -619,19 +619,19 @@ Module Mod新手法
 
         Dim intTAXCOMP As Integer
 
-        Dim strTax As String = gFrmプリント範囲.txtレポートFrom.Text
+        Dim strSIME As String = gFrmプリント範囲.txtレポートFrom.Text
         ' Substring(5) of yyyy/MM/dd gives MM/dd, so KIKAN reads MM/dd～MM/dd.
         Dim strThisMonth As String = gFrmプリント範囲.txt日付From.Text.Substring(5) & "～" & gFrmプリント範囲.txt日付To.Text.Substring(5)
         ' Without a closing day SIME is blank; otherwise it is To's day digits.
-        If Val(strTax) = 0 Then
-            strTax = " "
+        If Val(strSIME) = 0 Then
+            strSIME = " "
         Else
-            strTax = gFrmプリント範囲.txt日付To.Text.Substring(8, 2)
+            strSIME = gFrmプリント範囲.txt日付To.Text.Substring(8, 2)
         End If
 
         For i As Integer = 0 To gdtbPrint.Rows.Count - 1
             Dim r As DataRow = gdtbPrint.Rows(i)
-            r("SIME") = strTax
+            r("SIME") = strSIME
             r("KIKAN") = strThisMonth
 
             intTAXCOMP = CInt(r("TAXCOMP"))

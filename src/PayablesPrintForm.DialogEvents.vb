@@ -462,7 +462,7 @@ Partial Public Class PayablesPrintForm
     Private Sub ExportCsv()
         Dim strPath As String
         Dim intStatus As Integer
-        Dim ΩExc As Boolean
+        Dim blnExc As Boolean
 
         With gobjCommDB
             ' The message is set before the save dialog opens, so the prompt shows while the file
@@ -503,13 +503,13 @@ Partial Public Class PayablesPrintForm
             If fncCSV_Write_Head() = True Then
                 ' Trim lets a padded "1" still select Mod新手法.NewCSV_Write_Item.
                 If Trim(gJikkouK) = "1" Then
-                    ΩExc = Mod新手法.NewCSV_Write_Item()
+                    blnExc = Mod新手法.NewCSV_Write_Item()
                 Else
-                    ΩExc = fncCSV_Write_Item()
+                    blnExc = fncCSV_Write_Item()
                 End If
                 ' The last-used path is saved only when the header, title and items all succeed. A
                 ' cancelled or failed export keeps the previous path.
-                If ΩExc = True Then
+                If blnExc = True Then
                     With gobjCommDB
                         If .FncGET_MSG(27, 27) Then
                             gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -575,25 +575,25 @@ Partial Public Class PayablesPrintForm
     '機能　 :title行作成
     Private Function fncCSV_Write_Title() As Boolean
         Dim strSQL As String
-        Dim ΩRec As Boolean
+        Dim blnRec As Boolean
         Dim strTitle As String
-        Dim ΩNOR As Integer
-        Dim ΩKEI As Integer
+        Dim intNOR As Integer
+        Dim intKEI As Integer
 
         '基本消費税率の取得ＳＱＬ文作成
         strSQL = "SELECT RITU2 FROM TAXMF WHERE CD=1 "
 
         'ＳＱＬの発行
-        ΩRec = FncSQL_Read(strSQL)
+        blnRec = FncSQL_Read(strSQL)
         ' Exiting here leaves the result False, so ExportCsv skips the item rows. No message is
         ' shown for this failure.
-        If ΩRec = False Then
+        If blnRec = False Then
             Exit Function
         End If
 
         ' If no row exists, the rate stays 0 and the headers show 0.
         If mdrdMate1.Read() Then
-            ΩNOR = CInt(mdrdMate1.Item("RITU2").ToString)
+            intNOR = CInt(mdrdMate1.Item("RITU2").ToString)
         End If
 
         Call mdrdMate1.Close()
@@ -602,13 +602,13 @@ Partial Public Class PayablesPrintForm
         strSQL = "SELECT RITU2 FROM TAXMF WHERE CD=2 "
 
         'ＳＱＬの発行
-        ΩRec = FncSQL_Read(strSQL)
-        If ΩRec = False Then
+        blnRec = FncSQL_Read(strSQL)
+        If blnRec = False Then
             Exit Function
         End If
 
         If mdrdMate1.Read() Then
-            ΩKEI = CInt(mdrdMate1.Item("RITU2").ToString)
+            intKEI = CInt(mdrdMate1.Item("RITU2").ToString)
         End If
 
         Call mdrdMate1.Close()
@@ -623,8 +623,8 @@ Partial Public Class PayablesPrintForm
 
         ' The placeholders are replaced only after the whole title line is built, so every column
         ' picks up the same two rates.
-        strTitle = Replace(strTitle, "@@@KEI@@@", CStr(ΩKEI))
-        strTitle = Replace(strTitle, "@@@NOR@@@", CStr(ΩNOR))
+        strTitle = Replace(strTitle, "@@@KEI@@@", CStr(intKEI))
+        strTitle = Replace(strTitle, "@@@NOR@@@", CStr(intNOR))
 
 
         If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strTitle) = True Then

@@ -113,7 +113,7 @@ Partial Public Class PayablesPrintForm
 
         Dim strSTARTDATE, strENDDATE As String
         '取引データから、出力された仕入先マスタを抽出しデータとしてCSV出力する
-        Dim strSiire缶 As String     '仕入先コード
+        Dim strLineData As String     '仕入先コード
         '出力ファイル
         Dim win_sw As StreamWriter
         Dim Rtn As Boolean = True
@@ -202,21 +202,21 @@ Partial Public Class PayablesPrintForm
         Try
             Do While mdrdMate1.Read
                 '仕入先コード
-                strSiire缶 = ""
-                strSiire缶 = strSiire缶 & mdrdMate1("CD").ToString & ","
-                strSiire缶 = strSiire缶 & mdrdMate1("NM").ToString & ","
-                strSiire缶 = strSiire缶 & mdrdMate1("SIME1").ToString & ","
-                strSiire缶 = strSiire缶 & mdrdMate1("SIME2").ToString & ","
-                strSiire缶 = strSiire缶 & mdrdMate1("DDATE").ToString & ","
+                strLineData = ""
+                strLineData = strLineData & mdrdMate1("CD").ToString & ","
+                strLineData = strLineData & mdrdMate1("NM").ToString & ","
+                strLineData = strLineData & mdrdMate1("SIME1").ToString & ","
+                strLineData = strLineData & mdrdMate1("SIME2").ToString & ","
+                strLineData = strLineData & mdrdMate1("DDATE").ToString & ","
 
-                strSiire缶 = strSiire缶 & mdrdMate1("KUBN").ToString & ","
-                strSiire缶 = strSiire缶 & mdrdMate1("JAN").ToString & ","
-                strSiire缶 = strSiire缶 & mdrdMate1("DKEI").ToString & ","
-                strSiire缶 = strSiire缶 & mdrdMate1("UKEI").ToString & ","
+                strLineData = strLineData & mdrdMate1("KUBN").ToString & ","
+                strLineData = strLineData & mdrdMate1("JAN").ToString & ","
+                strLineData = strLineData & mdrdMate1("DKEI").ToString & ","
+                strLineData = strLineData & mdrdMate1("UKEI").ToString & ","
 
                 ' No line break is written, so every row's nine comma-terminated fields run on in
                 ' one line; a reader of this file must split it every nine fields.
-                win_sw.Write(strSiire缶)
+                win_sw.Write(strLineData)
 
             Loop
         Finally
