@@ -455,30 +455,30 @@ Partial Public Class PayablesPrintForm
             .CntFP.Refresh()
             '説明：プリントフォームの実行ボタンを押下時の処理
             Select Case e
-                Case 1
+                Case C_F終了
                     glngIni担当者 = .glngIni担当者
                     .Close()
                     Me.Close()
-                Case 5
-                    FncKey = 5
+                Case C_F印刷
+                    FncKey = eFnc.F5_帳票印刷
                     ' Print type 1, 2 and 3 map to buttons 5, 6 (test print) and 7. CSV output
                     ' leaves it unchanged.
                     gintPrintType = 1
-                Case 6              '試験印刷
-                    FncKey = 6
+                Case C_F即印刷              '試験印刷
+                    FncKey = eFnc.F6_帳票印刷出力
                     gintPrintType = 2
-                Case 7
-                    FncKey = 7
+                Case C_FＰＤＦ
+                    FncKey = eFnc.F7_ＰＤＦ出力
                     gintPrintType = 3
-                Case 8  'ＣＳＶ出力ボタン押下時
-                    FncKey = 8
+                Case C_FＣＳＶ  'ＣＳＶ出力ボタン押下時
+                    FncKey = eFnc.F8_ＣＳＶ出力
             End Select
             '集計が終わっていて印刷時に新手法で印刷
             .mblnChk_Cancel = False
 
             ' Only buttons 5 to 8 go on. Button 1 has already closed both forms, and any other
             ' value does nothing.
-            If e = 5 Or e = 6 Or e = 7 Or e = 8 Then
+            If e = C_F印刷 Or e = C_F即印刷 Or e = C_FＰＤＦ Or e = C_FＣＳＶ Then
                 ' "1" means the data is already aggregated, so the button only prints or exports.
                 ' A non-empty message from Execute stops the run.
                 If Trim(gJikkouK) = "1" Then
@@ -488,7 +488,7 @@ Partial Public Class PayablesPrintForm
                         MessageBox.Show(strSQLkakunin, "確認", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     End If
-                    If FncKey = 8 Then
+                    If FncKey = eFnc.F8_ＣＳＶ出力 Then
                         gFrmプリント範囲.Cursor = Cursors.Default
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
@@ -502,7 +502,7 @@ Partial Public Class PayablesPrintForm
                         gFrmプリント範囲.Refresh()
                         ' For PDF output, a non-zero return from subPDFFile_Out aborts before the
                         ' preview dialog opens.
-                        If FncKey = 7 Then
+                        If FncKey = eFnc.F7_ＰＤＦ出力 Then
                             L_intRtn = subPDFFile_Out()
                             If L_intRtn <> 0 Then
                                 gFrmRPT = Nothing
@@ -530,7 +530,7 @@ Partial Public Class PayablesPrintForm
 
                 ' "0" selects the legacy route: clear old files, write the condition file, then
                 ' wait for the data file.
-                If CInt(gJikkouK) = 0 Then
+                If CInt(gJikkouK) = C_旧環境 Then
                     'Ｚドライブが繋がっているか確認
                     If Directory.Exists("Z:\SIIRE\SETTING") = False Or Directory.Exists("Z:\SIIRE\GETDATA") = False Then
                         MessageBox.Show("ネットワークが接続していないか必要フォルダがありません。原因確認後再実行してください。", "実行エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
@@ -562,7 +562,7 @@ Partial Public Class PayablesPrintForm
                         MessageBox.Show("仕入先別税率別集計表用データの作成に失敗しました。原因確認後再実行してください。", "実行エラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                         Exit Sub
                     End If
-                ElseIf CInt(gJikkouK) = 1 Then
+                ElseIf CInt(gJikkouK) = C_新環境 Then
                     Dim gFrmRPT As New mFrmRptPrint
                     gintPrintType = 1
                     gFrmRPT.ShowDialog()
