@@ -194,8 +194,6 @@ Module Mod新手法
     ''' <remarks></remarks>
     Private Function Get_対象仕入先(ByVal dtbData As DataTable) As DataTable
 
-        Dim intNo As Integer = -1
-
         Dim intSITE_From As Integer    '店舗コード FROM
         Dim intSITE_To As Integer      '店舗コード TO
 
@@ -252,8 +250,6 @@ Module Mod新手法
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetData伝票単位(ByVal intSiire As Integer, ByVal bln前月 As Boolean) As DataTable
-
-        Dim intNo As Integer = -1
 
         Dim intSITE_From As Integer    '店舗コード From  
         Dim intSITE_To As Integer      '店舗コード To  
@@ -367,8 +363,6 @@ Module Mod新手法
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetData締日指定(ByVal lst伝票単位仕入先 As List(Of Integer), ByVal bln前月 As Boolean) As DataTable
-
-        Dim intNo As Integer = -1
 
         Dim intSITE_From As Integer    '店舗コード From  
         Dim intSITE_To As Integer      '店舗コード To  

@@ -177,7 +177,7 @@ Partial Public Class PayablesPrintForm
     ''' </summary>
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
         With gudt項目Data(intI)
-            .mstrName = CStr(strData(1))
+            .mstrName = strData(1)
             .mintFlag = CInt(strData(2))
             .mintKey = CInt(strData(3))
             .mintPosX = CInt(strData(4))
@@ -187,14 +187,14 @@ Partial Public Class PayablesPrintForm
             .mintHome = CInt(strData(8))
             .mintOrder = CInt(strData(9))
             .mintNoteFlag = CInt(strData(10))
-            .mstrNoteContents = CStr(strData(11))
+            .mstrNoteContents = strData(11)
             .mintToTxtFlag = CInt(strData(12))
             .mlngInitFrom = CLng(strData(13))
             .mlngInitTo = CLng(strData(14))
             .mintNnsMaxByte = CInt(strData(15))
             .mintCopyFlag = CInt(strData(16))
-            .mstrMemo1 = CStr(strData(17))
-            .mstrMemo2 = CStr(strData(18))
+            .mstrMemo1 = strData(17)
+            .mstrMemo2 = strData(18)
         End With
     End Sub
 #End Region

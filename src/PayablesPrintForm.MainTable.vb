@@ -387,10 +387,6 @@ PrintProcEnd:
 
     Private Sub subMain_Insert_伝票年(ByVal Row As System.Data.DataRow, ByVal intTenpo As Integer)
         Dim dROW As DataRow
-        Dim intTenpo1 As Integer
-
-        intTenpo1 = CType(Row.Item("GTENPO"), Integer)
-
         dROW = gdtbMain.NewRow
         dROW.Item("TENPO") = intTenpo        'Key
         dROW.Item("SIIRECD") = CType(Row.Item("GSIIRE"), Integer)  'Key

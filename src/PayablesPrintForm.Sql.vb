@@ -15,7 +15,6 @@ Partial Public Class PayablesPrintForm
 #Region "[SQL文実行]"
 
     Private Function FncSQL_Exec(ByVal strSQL As String) As Boolean
-        Dim intRet As Integer
         Dim ex As Exception
 
         FncSQL_Exec = False
@@ -27,7 +26,7 @@ Partial Public Class PayablesPrintForm
                 .Connection = ModH0820NZYA_Main.gobjCommDB.mcnnMate
             End With
 
-            intRet = mcmdMate1.ExecuteNonQuery()
+            mcmdMate1.ExecuteNonQuery()
         Catch ex
             ' Any error is swallowed and reported only as False.
             Exit Function
@@ -430,18 +429,13 @@ Partial Public Class PayablesPrintForm
         strfile = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "_" & gstrPGMID & ".PDF"
         PDFHantei = "PDFファイル(*.pdf)|*.PDF"
 
-        Dim prm_com As clsCommDB.mclsCommDB
-        prm_com = gobjCommDB
-
-        prm_com.mstrCSV_Write_Title = strtitle
-        prm_com.mstrCSV_Write_Path = strpath
-        prm_com.mstrCSV_Write_Name = strfile
-        prm_com.mstrCSV_Write_Filter = PDFHantei
-        prm_com.mstrCSV_Write_Filter_Chk = ".PDF"
-        prm_com.pfcCSV_Write_Main()
-        strfile = prm_com.mstrCSV_Write_File_Name '書込みファイル名
-
-        prm_com = Nothing
+        gobjCommDB.mstrCSV_Write_Title = strtitle
+        gobjCommDB.mstrCSV_Write_Path = strpath
+        gobjCommDB.mstrCSV_Write_Name = strfile
+        gobjCommDB.mstrCSV_Write_Filter = PDFHantei
+        gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
+        gobjCommDB.pfcCSV_Write_Main()
+        strfile = gobjCommDB.mstrCSV_Write_File_Name '書込みファイル名
 
         Flg = gobjCommDB.mintCSV_Write_Status
         ' Status 0 shows message 29, 1 message 21, 2 message 22 and any other message 20; the message is

@@ -429,11 +429,9 @@ PRINT閉:
         ' This 0 remains if the name-master lookup finds nothing.
         gintNameGet = 0
 
-        Dim objSNAME As clsSNAME.mclsSNAME
-        objSNAME = gobjSname
         ' The key is company, main 999 and sub 193. Convert.ToInt32 rounds VALUE1 to the nearest
         ' even integer, so 2.5 gives 2 and 3.5 gives 4. A value outside the Integer range throws.
-        With objSNAME
+        With gobjSname
             .mudtSNAME(0).mintKAISYA = gintIni会社
             .mudtSNAME(0).mintMAIN = 999
             .mudtSNAME(0).mlngSUB = 193
@@ -442,14 +440,12 @@ PRINT閉:
                 gintNameGet = Convert.ToInt32(.mudtSNAME(0).mdecVALUE1)
             End If
         End With
-        objSNAME = Nothing
 
         ' The value stays 0 unless the sub 248 entry is found. Only the value 3 changes what
         ' happens at close.
         gintSyoiTenpo = 0
 
-        objSNAME = gobjSname
-        With objSNAME
+        With gobjSname
             .mudtSNAME(0).mintKAISYA = gintIni会社
             .mudtSNAME(0).mintMAIN = 999
             .mudtSNAME(0).mlngSUB = 248
@@ -458,7 +454,6 @@ PRINT閉:
                 gintSyoiTenpo = Convert.ToInt32(.mudtSNAME(0).mdecVALUE1)
             End If
         End With
-        objSNAME = Nothing
 
         '実行パラメータ_Set
         mstrCommand = Command()
