@@ -1,4 +1,4 @@
-''' <summary>Jobs 2 and 3: the date range from the closing day, the store boxes.</summary>
+''' <summary>The date range from the closing day, the store boxes.</summary>
 Public Class DialogTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>Job 8: the legacy route (Xml実行環境 "0") with the legacy system's stand-in.</summary>
+''' <summary>The legacy route (Xml実行環境 "0") with the legacy system's stand-in.</summary>
 Public Class LegacyRouteTests
     Implements IDisposable
 

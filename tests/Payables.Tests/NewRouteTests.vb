@@ -1,4 +1,4 @@
-''' <summary>Jobs 4 to 7: the new route (Xml実行環境 "1"), F5 to F8 on the sample data.</summary>
+''' <summary>The new route (Xml実行環境 "1"), F5 to F8 on the sample data.</summary>
 Public Class NewRouteTests
 
     Private Shared Function Row(ByVal intSiire As Integer) As DataRow

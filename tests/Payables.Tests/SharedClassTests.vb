@@ -1,4 +1,4 @@
-''' <summary>The rules the jobs rest on: rounding kinds, the tax rate by date, messages.</summary>
+''' <summary>The rules the outputs rest on: rounding kinds, the tax rate by date, messages.</summary>
 Public Class SharedClassTests
 
     <Fact>

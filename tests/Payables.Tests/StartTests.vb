@@ -1,4 +1,4 @@
-''' <summary>Job 1: the start, and F1 (job 9).</summary>
+''' <summary>The start, and F1 exit.</summary>
 Public Class StartTests
 
     <Fact>
