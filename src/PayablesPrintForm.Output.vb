@@ -495,7 +495,7 @@ Partial Public Class PayablesPrintForm
                         gFrmプリント範囲.Refresh()
                         Call ExportCsv()
                     Else
-                        Dim gFrmRPT As New mFrmRptPrint
+                        Dim objRptDlg As New mFrmRptPrint
                         gFrmプリント範囲.Cursor = Cursors.Default
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
@@ -505,12 +505,12 @@ Partial Public Class PayablesPrintForm
                         If FncKey = eFnc.F7_ＰＤＦ出力 Then
                             L_intRtn = subPDFFile_Out()
                             If L_intRtn <> 0 Then
-                                gFrmRPT = Nothing
+                                objRptDlg = Nothing
                                 Exit Sub
                             End If
                         End If
-                        gFrmRPT.ShowDialog()
-                        gFrmRPT = Nothing
+                        objRptDlg.ShowDialog()
+                        objRptDlg = Nothing
                     End If
 
                     Exit Sub
@@ -563,10 +563,10 @@ Partial Public Class PayablesPrintForm
                         Exit Sub
                     End If
                 ElseIf CInt(gJikkouK) = C_新環境 Then
-                    Dim gFrmRPT As New mFrmRptPrint
+                    Dim objRptDlg As New mFrmRptPrint
                     gintPrintType = 1
-                    gFrmRPT.ShowDialog()
-                    gFrmRPT = Nothing
+                    objRptDlg.ShowDialog()
+                    objRptDlg = Nothing
                     Exit Sub
                 End If
             Else
