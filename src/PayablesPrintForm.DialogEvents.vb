@@ -270,7 +270,7 @@ Partial Public Class PayablesPrintForm
 
                 ' The flag of definition entry 1 decides whether the cursor starts on the store or
                 ' on the year-month.
-                If .gudt項目Data(1).mintFlag = 1 Then
+                If .gudt項目Data(C_店舗).mintFlag = 1 Then
                     .txt店舗From.Focus()
                 Else
                     .txt年月日From.Focus()

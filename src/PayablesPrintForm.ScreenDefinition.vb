@@ -367,102 +367,101 @@ Partial Public Class PayablesPrintForm
 
         '店舗コード
         strXml項目 = Split(mXml画面定義.Xml店舗, ",")
-        Call sub各項目定義変換処理(strXml項目, 1)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_店舗)    　  '展開
 
         '対象年月
         strXml項目 = Split(mXml画面定義.Xml年月, ",")
-        Call sub各項目定義変換処理(strXml項目, 2)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_年月)    　  '展開
 
         '基準日付
         strXml項目 = Split(mXml画面定義.Xml日付, ",")
-        Call sub各項目定義変換処理(strXml項目, 3)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_日付)    　  '展開
 
         '大分類
         strXml項目 = Split(mXml画面定義.Xml大分類, ",")
-        Call sub各項目定義変換処理(strXml項目, 4)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_大分)    　  '展開
 
         '分類
         strXml項目 = Split(mXml画面定義.Xml分類, ",")
-        Call sub各項目定義変換処理(strXml項目, 5)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_分類)    　  '展開
 
         '部門
         strXml項目 = Split(mXml画面定義.Xml部門, ",")
-        Call sub各項目定義変換処理(strXml項目, 6)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_部門)    　  '展開
 
         '仕入先
         strXml項目 = Split(mXml画面定義.Xml仕入先, ",")
-        Call sub各項目定義変換処理(strXml項目, 7)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_仕入先)    　  '展開
 
         'メーカー
         strXml項目 = Split(mXml画面定義.Xmlメーカー, ",")
-        Call sub各項目定義変換処理(strXml項目, 8)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_メーカー)    　  '展開
 
         '商品
         strXml項目 = Split(mXml画面定義.Xml商品, ",")
-        Call sub各項目定義変換処理(strXml項目, 9)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_商品)    　  '展開
 
         '得意先
         strXml項目 = Split(mXml画面定義.Xml得意先, ",")
-        Call sub各項目定義変換処理(strXml項目, 10)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_得意先)    　  '展開
 
         '担当者
         strXml項目 = Split(mXml画面定義.Xml担当者, ",")
-        Call sub各項目定義変換処理(strXml項目, 11)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_担当者)    　  '展開
 
         'クラス
         strXml項目 = Split(mXml画面定義.Xmlクラス, ",")
-        Call sub各項目定義変換処理(strXml項目, 12)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_クラス)    　  '展開
 
         '委託
         strXml項目 = Split(mXml画面定義.Xml委託, ",")
-        Call sub各項目定義変換処理(strXml項目, 13)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_委託)    　  '展開
 
         'レポート番号
         strXml項目 = Split(mXml画面定義.Xmlレポート, ",")
-        ' The Xmlレポート row goes to index 14, not 3, even though it is third in the definition list
-        ' and its key column is 003. Indexes follow this call list, so reordering the calls moves
-        ' every item after the change.
-        Call sub各項目定義変換処理(strXml項目, 14)    　  '展開
+        ' The Xmlレポート row goes to index C_レポート (14), not 3, even though it is third in the
+        ' definition list and its key column is 003.
+        Call sub各項目定義変換処理(strXml項目, C_レポート)    　  '展開
 
         'レジ
         strXml項目 = Split(mXml画面定義.Xmlレジ, ",")
-        Call sub各項目定義変換処理(strXml項目, 15)    　  '展開
+        Call sub各項目定義変換処理(strXml項目, C_レジ)    　  '展開
 
         'チェック項目1
         strXml項目 = Split(mXml画面定義.Xmlチェック1, ",")
-        Call subチェックボックス定義変換処理(strXml項目, 1)    　  '展開
+        Call subチェックボックス定義変換処理(strXml項目, C_チェック1)    　  '展開
 
         'チェック項目2
         strXml項目 = Split(mXml画面定義.Xmlチェック2, ",")
-        Call subチェックボックス定義変換処理(strXml項目, 2)    　  '展開
+        Call subチェックボックス定義変換処理(strXml項目, C_チェック2)    　  '展開
 
         'ラジオ項目1
         strXml項目 = Split(mXml画面定義.Xmlラジオ1, ",")
-        Call subラジオボックス定義変換処理(strXml項目, 1)    　  '展開
+        Call subラジオボックス定義変換処理(strXml項目, C_ラジオ1)    　  '展開
 
         'ラジオ項目2
         strXml項目 = Split(mXml画面定義.Xmlラジオ2, ",")
-        Call subラジオボックス定義変換処理(strXml項目, 2)    　  '展開
+        Call subラジオボックス定義変換処理(strXml項目, C_ラジオ2)    　  '展開
 
         'ラジオ項目3
         strXml項目 = Split(mXml画面定義.Xmlラジオ3, ",")
-        Call subラジオボックス定義変換処理(strXml項目, 3)    　  '展開
+        Call subラジオボックス定義変換処理(strXml項目, C_ラジオ3)    　  '展開
 
         ''帳票ヘッダー
         'ヘッダー1
         strXml項目 = Split(mXml画面定義.Xml帳票ヘッダーA, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strXml項目, 1)    　  '展開
+        Call sub帳票ヘッダー項目定義変換処理(strXml項目, C_ヘッダー1)    　  '展開
 
         'ヘッダー2
         strXml項目 = Split(mXml画面定義.Xml帳票ヘッダーB, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strXml項目, 2)    　  '展開
+        Call sub帳票ヘッダー項目定義変換処理(strXml項目, C_ヘッダー2)    　  '展開
         'ヘッダー3
         strXml項目 = Split(mXml画面定義.Xml帳票ヘッダーC, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strXml項目, 3)    　  '展開
+        Call sub帳票ヘッダー項目定義変換処理(strXml項目, C_ヘッダー3)    　  '展開
 
         'ヘッダー4
         strXml項目 = Split(mXml画面定義.Xml帳票ヘッダーD, ",")
-        Call sub帳票ヘッダー項目定義変換処理(strXml項目, 4)    　  '展開
+        Call sub帳票ヘッダー項目定義変換処理(strXml項目, C_ヘッダー4)    　  '展開
 
         '---------------
 

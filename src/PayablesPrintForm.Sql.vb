@@ -395,7 +395,7 @@ Partial Public Class PayablesPrintForm
         With gFrm買掛売掛明細
             .gParaヒント(4).strHinto = " /*+ INDEX(urtzm urtzm_idx_1) */ "
             '入力
-            If gudt項目Data(1).mintFlag = 1 Then
+            If gudt項目Data(C_店舗).mintFlag = 1 Then
                 If gintIni処理店舗 = 99999 Then
                     ' Store 99999 means all stores; a range from 0 to 99999 or beyond needs no
                     ' store condition, while any other configured store is fixed to its own code.
